@@ -237,8 +237,10 @@ ErrImg:
                 '   TAG number   36868
                 iD = 36868
             Case "gps"
+                Open(filepath)
                 Str = ReadGpsDateAndTimeStamp(Lgn)
-                ReadXDateTime = Str
+                Close()
+                Return Str
         End Select
 
         '   ouvrir l'image 
@@ -424,7 +426,7 @@ Suite:
                     ' and GPS stamp and leaves the original date alone.
                     Dim Cols() As String = Split(_WriteArray(nc), " ; ")
                     DtWhTp = Cols(4) & " " & Cols(6)
-                    ChkArrayOK = Write(Cols(7) & "\" & Cols(0), _
+                    ChkArrayOK = Write(Cols(7) & IO.Path.DirectorySeparatorChar & Cols(0), _
                     CDbl(Cols(1)), _
                     CDbl(Cols(2)), _
                     CDbl(Cols(3)), _
@@ -787,7 +789,7 @@ Suite:
         If StrDt = Util._DateTimeNull Or ValOK = False Then
             StrDt = ""
             DetectCrdToWrite = ""
-            errImg = False
+            errImg = True
             Exit Function
         End If
 
@@ -1118,10 +1120,9 @@ Suite:
 
         Try
             StrRd1 = My.Computer.FileSystem.OpenTextFileReader(FileListPath)
-            lgnIn = Replace(StrRd1.ReadLine, vbTab, ";")
 
             Do While StrRd1.EndOfStream = False
-
+                lgnIn = Replace(StrRd1.ReadLine, vbTab, ";")
                 SgArr = Split(lgnIn, ";")
                 '   il faut tester la syntaxe du champs heure et date
                 SgArr(4) = Replace(SgArr(4), "/", ":")
@@ -1164,7 +1165,6 @@ Suite:
                     ReDim Preserve ToutArray(Lng1)
                 End If
                 ToutArray(Lng1) = Join(SgArr, ";")
-                lgnIn = Replace(StrRd1.ReadLine, vbTab, ";")
             Loop
         Catch ex As Exception
             ' Any line that fails to parse, a header line included, discards the whole array.

@@ -158,14 +158,16 @@ Public Class frmEXIF
 
         For Each itm In ImgSelCollection
             path_item = GetLwFilePath(itm)
-            cr = _Gx.Write(path_item, CrdLon, CrdLat, CrdAlt, gdth, crdNoRef, CrdFmt, crdTyp)
 
             If CkMapDatum.Checked Then
-                ' The datum tag is rewritten only when it differs from _MapDatum.
+                ' The datum tag is rewritten only when it differs from _MapDatum, in the photo
+                ' opened here, and reaches the file with the Write below, which reuses it.
+                _Gx.Open(path_item)
                 If _Gx.ReadMapDatum <> _MapDatum Then
                     _Gx.WriteMapDatum(_MapDatum)
                 End If
             End If
+            cr = _Gx.Write(path_item, CrdLon, CrdLat, CrdAlt, gdth, crdNoRef, CrdFmt, crdTyp)
             If cr Then 'si écriture effectuée
                 ptImg = ptImg + 1
             End If
@@ -508,7 +510,7 @@ Public Class frmEXIF
         ' C:\Prog\src\bin\Release gives C:\Prog\Exemples\.
         path_init = My.Computer.FileSystem.GetParentPath(Application.StartupPath)
         path_init = My.Computer.FileSystem.GetParentPath(path_init)
-        path_init = My.Computer.FileSystem.GetParentPath(path_init) & "\Exemples\"
+        path_init = IO.Path.Combine(My.Computer.FileSystem.GetParentPath(path_init), "Exemples") & IO.Path.DirectorySeparatorChar
 
         ' Lecture du dernier fichier utilisé:
         path = path_init & "Adonis pyrenaica - ncGa0832.JPG"
@@ -586,13 +588,13 @@ Public Class frmEXIF
 
     Public Function GetLwFilePath(ByVal ptSel As Integer) As String
         Dim s As String
-        s = ListImg.Items(ptSel).SubItems(6).Text & "\" & ListImg.Items(ptSel).SubItems(0).Text
+        s = ListImg.Items(ptSel).SubItems(6).Text & IO.Path.DirectorySeparatorChar & ListImg.Items(ptSel).SubItems(0).Text
         Return s
     End Function
 
     Public Function GetLwFilePath(ByVal imgItem As ListViewItem) As String
         Dim s As String
-        s = imgItem.SubItems(6).Text & "\" & imgItem.SubItems(0).Text
+        s = imgItem.SubItems(6).Text & IO.Path.DirectorySeparatorChar & imgItem.SubItems(0).Text
         Return s
     End Function
 
@@ -1227,7 +1229,7 @@ Public Class frmEXIF
         MsgBox(msg, MsgBoxStyle.OkOnly, "Tags GPS")
     End Sub
 
-    Private Sub txtLocUtC_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtLocUtC_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bxtTLocMoinsUtC.TextChanged
         Dim st As String
         Try
             st = bxtTLocMoinsUtC.Text
@@ -1241,7 +1243,7 @@ Public Class frmEXIF
 
     Private Sub mnuPtInterrogAide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuPtInterrogAide.Click
         Try
-            Process.Start(My.Application.Info.DirectoryPath & "\AideRw.htm")
+            Process.Start(IO.Path.Combine(My.Application.Info.DirectoryPath, "AideRw.htm"))
         Catch
             MsgBox("Aide non disponible")
         End Try
