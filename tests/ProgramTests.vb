@@ -191,6 +191,7 @@ Public Class ProgramTests
         f = Demarrer()
         Assert.False(f.mnuOptionsTlocMutcAuto.Checked)
         Assert.Equal("48", f.txtLatDeg.Text)
+        Assert.DoesNotContain(Application.OpenForms.Cast(Of Form), Function(x) TypeOf x Is RwGpsExif.FrmWait AndAlso x.Visible)
         f.Close()
     End Sub
 
