@@ -6,6 +6,8 @@
 ''' </summary>
 Friend Module Aide
 
+    Friend Const Prive As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+
     Friend Sub Regler(ByVal cle As String, ByVal valeur As String)
         SaveSetting("RwGpsExif", "GpsParams", cle, valeur)
     End Sub
@@ -147,14 +149,13 @@ Friend Module Aide
     ''' </summary>
     Friend Function Choisir(ByVal chemin As String) As Action(Of Form)
         Return Sub(f)
-                   Dim prive = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                   Dim dlg As Object = f.GetType().GetField("owner", prive).GetValue(f)
+                   Dim dlg As Object = f.GetType().GetField("owner", Prive).GetValue(f)
                    If TypeOf dlg Is FolderBrowserDialog Then
                        CType(dlg, FolderBrowserDialog).SelectedPath = chemin
                        f.DialogResult = DialogResult.OK
                    Else
-                       CType(GetType(FileDialog).GetField("fileNameComboBox", prive).GetValue(dlg), ComboBox).Text = chemin
-                       CType(GetType(FileDialog).GetField("openSaveButton", prive).GetValue(dlg), Button).PerformClick()
+                       CType(GetType(FileDialog).GetField("fileNameComboBox", Prive).GetValue(dlg), ComboBox).Text = chemin
+                       CType(GetType(FileDialog).GetField("openSaveButton", Prive).GetValue(dlg), Button).PerformClick()
                    End If
                End Sub
     End Function
@@ -185,7 +186,7 @@ Friend Module Aide
 
     Friend Function Texte(ByVal f As Form) As String
         Dim s As String = f.Text
-        Dim fi = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim fi = f.GetType().GetField("msgbox_text", Prive)
         If fi IsNot Nothing Then s &= vbLf & CStr(fi.GetValue(f))
         For Each c As Control In Tous(f)
             s &= vbLf & c.Name & "=" & c.Text
@@ -204,7 +205,14 @@ Friend Module Aide
     End Function
 
     Friend Sub Clic(ByVal c As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
+        GetType(Control).GetMethod("OnClick", Prive).Invoke(c, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>
+    ''' Opens a menu as the user does, which raises its Popup event.
+    ''' </summary>
+    Friend Sub Deplier(ByVal m As MenuItem)
+        GetType(MenuItem).GetMethod("OnPopup", Prive).Invoke(m, {EventArgs.Empty})
     End Sub
 
 End Module

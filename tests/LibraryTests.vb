@@ -10,7 +10,7 @@ Public Class LibraryTests
         Assert.True(c.Open(p))
         Assert.Equal("2.3.1", c.GetExifVersion)
         Assert.Equal("2.2.0.0", c.GetGpsVersion)
-        Dim tmp As String = CStr(GetType(GpsExif.Coord).GetField("_fileTemp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(c))
+        Dim tmp As String = CStr(GetType(GpsExif.Coord).GetField("_fileTemp", Prive).GetValue(c))
         Assert.True(File.Exists(tmp))
         c.Close()
         Assert.False(File.Exists(tmp))

@@ -64,7 +64,7 @@ Public Class Util
     ''' </summary>
     Public Function GetDTfromExifDT(ByVal s As String) As Date
         Dim d As Date = DateTimePicker.MinimumDateTime
-        If VerfStrDateTime(s, False) AndAlso DTfromExifDT(s) > d Then d = DTfromExifDT(s)
+        If VerfStrDateTime(s, False) Then d = New Date(Math.Max(DTfromExifDT(s).Ticks, d.Ticks))
         Return d
     End Function
 
