@@ -33,7 +33,7 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub L3_WritePositionAndDates()
-        Dim p As String = Photo(NewDir(), "a.jpg", extra:={Tag(270, 2, Ascii("Titre"))})
+        Dim p As String = Photo(NewDir(), "a.jpg", extra:={Tag(270, 2, Text.Encoding.GetEncoding(1252).GetBytes("Tour Eiffel, été" & Chr(0)))})
         Dim c As New GpsExif.Coord
         Assert.True(c.Write(p, 2.2945, 48.8584, 35.5, "2024:05:06 08:00:04", "2024:01:02 03:04:05", "D0M0S2", "10001"))
         c.Close()
@@ -46,7 +46,9 @@ Public Class LibraryTests
         Assert.Contains("TestMake", tags)
         Assert.Contains("Easting=448252 m", tags)
         Assert.Contains("Northing=5411954,91 m", tags)
-        Assert.Contains("Titre", tags)
+        Using b As New Bitmap(p)
+            Assert.EndsWith("Tour Eiffel, été" & Chr(0), Text.Encoding.GetEncoding(1252).GetString(b.GetPropertyItem(270).Value))
+        End Using
     End Sub
 
     <Fact>
@@ -77,11 +79,12 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub L6_TagReports()
-        Dim p As String = Photo(NewDir(), "a.jpg", extra:={Tag(40093, 1, Text.Encoding.Unicode.GetBytes("Moi" & Chr(0))), Tag(18, 2, Ascii("WGS84"))})
+        Dim p As String = Photo(NewDir(), "a.jpg", extra:={Tag(40093, 1, Text.Encoding.Unicode.GetBytes("Moi" & Chr(0))), Tag(18, 2, Ascii("WGS84")), Tag(274, 3, {8, 0})})
         Dim c As New GpsExif.Coord
         Dim exif As String = c.GetMessage(p, "Exif")
         Assert.Contains("Fabricant    " & vbTab & "TestMake", exif)
         Assert.Contains("Date Originale " & vbTab & "2024:05:06 10:00:04", exif)
+        Assert.Contains("Orientation  " & vbTab & "Rotation 270" & vbCrLf, exif)
         Assert.Contains("GpsMapDatum  " & vbTab & "WGS84", c.GetMessage(p, "Gps"))
         Assert.Contains("Auteur       " & vbTab & "Moi", c.GetMessage(p, "WinXP"))
         c.Close()
@@ -117,11 +120,11 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub L9_XPAndArtist()
-        Dim p As String = Photo(NewDir(), "a.jpg", extra:={Tag(40091, 1, Text.Encoding.Unicode.GetBytes("Titre XP" & Chr(0)))})
+        Dim p As String = Photo(NewDir(), "a.jpg", extra:={Tag(40091, 1, Text.Encoding.Unicode.GetBytes("Opéra de Sydney" & Chr(0)))})
         Dim c As New GpsExif.Coord
         Dim t As String = "", cm As String = "", a As String = "", k As String = "", s As String = ""
         c.ReadXPProperty(p, t, cm, a, k, s)
-        Assert.Equal({"Titre XP", "..."}, {t, a})
+        Assert.Equal({"Opéra de Sydney", "..."}, {t, a})
         c.ReadArtist = "Moi"
         Assert.Equal("Moi", c.ReadArtist)
         c.Close()

@@ -8,12 +8,11 @@ Public Class ProgramTests
     <Fact>
     Public Sub P1_Start()
         Dim d As String = Dossier()
-        Regler("FmtRw", "D0M4S0")
-        Regler("_Options", "Maintien")
-        Regler("_LmUAuto", "True")
-        Regler("_MapDatum", "NTF")
-        Regler("_filepath", Path.Combine(d, "a.jpg"))
-        Dim f = Demarrer()
+        Dim f = Ouvrir(d, "Maintien")
+        f.mnuFormatD0M4S0.PerformClick()
+        Dialogues(Sub() Clic(f.bxtMapDatum), Saisir("NTF"))
+        f.Close()
+        f = Demarrer()
         Assert.Equal("NTF", f.bxtMapDatum.Text)
         Assert.True(f.mnuOptionsTlocMutcAuto.Checked)
         Assert.Equal(CStr(Offset), f.bxtTLocMoinsUtC.Text)
@@ -314,6 +313,8 @@ Public Class ProgramTests
         Assert.Equal(t.AddHours(Offset), tz.GetTimeHere(t))
         Assert.Equal(New Date(2007, 3, 1, 2, 16, 35).AddHours(Offset), tz.InternetTimeToVbLocalTime("2007-02-28T20:16:35-06:00"))
         Assert.Equal(New Date(2006, 3, 2, 21, 6, 28).AddHours(Offset), tz.InternetTimeToVbLocalTime("Thu, 2 Mar 2006 21:06:28 +0000"))
+        Assert.Equal(New Date(2007, 2, 28, 23, 46, 35).AddHours(Offset), tz.InternetTimeToVbLocalTime("2007-02-28T20:16:35-03:30"))
+        Assert.Equal(New Date(2006, 3, 2, 15, 36, 28).AddHours(Offset), tz.InternetTimeToVbLocalTime("Thu, 2 Mar 2006 21:06:28 +0530"))
     End Sub
 
 End Class

@@ -1926,8 +1926,6 @@ Suite:
                 Case 7
                     workStr = "Transverse"
                 Case 8
-                    workStr = "D55"
-                Case 9
                     workStr = "Rotation 270"
                 Case Else
                     workStr = "Inconnu"
@@ -3092,8 +3090,8 @@ Suite:
     ''' <summary>
     ''' Degrees and minutes are truncated to their number of decimals; the seconds left over are
     ''' rounded. Example: 46.75 with "D0M2S0" gives 46/1, then 2700 s left, so 4500/100 minutes,
-    ''' then 0/1 seconds. The remainders pass through CSng, so single-precision rounding can
-    ''' leave a small leftover in the seconds.
+    ''' then 0/1 seconds. Each leftover is taken from the part that was truncated, so none comes
+    ''' out negative.
     ''' </summary>
     Private Function ConvertSngToRat( _
     ByVal typCrd As String, ByVal ref As String, ByVal valIn As Double, _
@@ -3125,14 +3123,14 @@ Suite:
         msYnger.Deg.Den = CInt(System.Math.Pow(10, Sgizle))
         smthrg = (hgy / 3600) * msYnger.Deg.Den
         msYnger.Deg.Num = CInt(Int(smthrg))
-        xd = hgy - (CSng(msYnger.Deg.Num) / CSng(msYnger.Deg.Den) * 3600)
+        xd = (smthrg - msYnger.Deg.Num) / msYnger.Deg.Den * 3600
         hgy = xd
 
         Sgizle = CSng(Mid(fmtCoord, 4, 1)) '   nombre de décimales selon choix utilisateur
         msYnger.Min.Den = CInt(System.Math.Pow(10, Sgizle))
         smthrg = (hgy / 60) * msYnger.Min.Den
         msYnger.Min.Num = CInt(Int(smthrg))
-        xd = hgy - (CSng(msYnger.Min.Num) / CSng(msYnger.Min.Den) * 60)
+        xd = (smthrg - msYnger.Min.Num) / msYnger.Min.Den * 60
         hgy = xd
 
         Sgizle = CSng(Mid(fmtCoord, 6, 1)) '   nombre de décimales selon choix utilisateur

@@ -159,14 +159,14 @@ Public Class claTimeZone
         sTimeZone = Replace(sTimeZone, "Z", "+00:00") 'if zulu (ie GMT0)
 
         isEastOfEurope = CBool(IIf(Left$(sTimeZone, 1) = "+", True, False))
-        lOffset = CLng(Mid$(sTimeZone, (Len(sTimeZone) - 4), 2)) + (CLng(Right$(sTimeZone, 2)) * 2)
+        lOffset = CLng(Mid$(sTimeZone, (Len(sTimeZone) - 4), 2)) * 60 + CLng(Right$(sTimeZone, 2))
 
         ' A zone ahead of UTC is subtracted to reach UTC, and one behind is added. GetTimeHere
         ' then applies this machine's offset.
         If isEastOfEurope Then
-            dResult = DateAdd("H", -lOffset, dResult)
+            dResult = DateAdd("n", -lOffset, dResult)
         Else
-            dResult = DateAdd("H", lOffset, dResult)
+            dResult = DateAdd("n", lOffset, dResult)
         End If
 
         Iso8601TimeToLocalVbTime = GetTimeHere(dResult)
@@ -217,18 +217,18 @@ Public Class claTimeZone
         ' The zone is taken after the last space. lPos + 2 skips both the space and the sign.
         lPos = InStrRev(sTimeZone, " ")
         If lPos > 0 Then
-            sTimeDifference = Mid$(sTimeZone, lPos + 2) '* 2 in order to calculate minute
+            sTimeDifference = Mid$(sTimeZone, lPos + 2)
             sTimeDifference = Replace(sTimeDifference, ":", "")
             sTimeDifference = Replace(sTimeDifference, " ", "")
-            lOffset = CLng(Left$(sTimeDifference, 2)) + (CLng(Right$(sTimeZone, 2)) * 2)
+            lOffset = CLng(Left$(sTimeDifference, 2)) * 60 + CLng(Right$(sTimeZone, 2))
         Else
             lOffset = 0 'Thu, 2 Mar 2006 21:06:28 +0000
         End If
 
         If isEastOfEurope Then
-            dResult = DateAdd("H", -lOffset, dResult)
+            dResult = DateAdd("n", -lOffset, dResult)
         Else
-            dResult = DateAdd("H", lOffset, dResult)
+            dResult = DateAdd("n", lOffset, dResult)
         End If
 
         Rfc822TimeToLocalVbTime = GetTimeHere(dResult)

@@ -398,6 +398,7 @@ Public Class frmEXIF
 
         _fmtAffRw = fmt
         bxtFormat.Text = fmt
+        SaveSetting("RwGpsExif", "GpsParams", "FmtRw", _fmtAffRw)
 
         crdTyp = "11110"  ' format externe dans la box
         ReadCoordFromBoxes(Gps_Lon, Gps_Lat, Gps_Alt, gdth, xdth, crdTyp)
@@ -1416,6 +1417,7 @@ Public Class frmEXIF
             "Tag Exif GpsMapDatum" & vbCrLf & _
             "Défaut : RGF93 (Fr) = WGS84", "", _MapDatum)
         bxtMapDatum.Text = _MapDatum
+        SaveSetting("RwGpsExif", "GpsParams", "_MapDatum", _MapDatum)
     End Sub
 
     Private Sub bxtLocUtC_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bxtTLocMoinsUtC.Click
