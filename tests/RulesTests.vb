@@ -116,15 +116,15 @@ Public Class RulesTests
         Dim d As String = NewDir()
         For Each fmt As String In {"D6M0S0", "D4M0S0", "D0M4S0", "D0M2S0", "D0M0S2", "D0M0S0"}
             Dim unite As Double = Math.Min(10 ^ -Val(fmt(1)), Math.Min(10 ^ -Val(fmt(3)) / 60, 10 ^ -Val(fmt(5)) / 3600))
+            Dim proche = Function(v As Double, w As Double) Math.Abs(v - w) <= unite * 1.001 + Math.Abs(w) * 0.00000012
             For Each pos As Double() In {({2.2945, 45.1234}), ({5.6674, 45.1234}), ({151.2153, 45.1234}), ({-1.25, 45.1234}), ({-70.6483, -33.4569}), ({151.2153, -33.8568})}
-                p = Photo(d, fmt & pos(0) & ".jpg")
+                p = Photo(d, fmt & pos(0) & pos(1) & ".jpg")
                 c.Write(p, pos(0), pos(1), 120.5, "2024:05:06 08:00:04", "", fmt, "11110")
                 c.Close()
                 Dim lon, lat, alt As Double
                 Dim g As String = "", x As String = "", f As String = ""
                 c.Read(p, lon, lat, alt, g, x, f)
                 c.Close()
-                Dim proche = Function(v As Double, w As Double) Math.Abs(v - w) <= unite * 1.001 + Math.Abs(w) * 0.00000012
                 Assert.True(proche(lon, pos(0)) AndAlso proche(lat, pos(1)), fmt & " " & pos(0) & " " & pos(1) & " : " & lon & " " & lat)
             Next
         Next
