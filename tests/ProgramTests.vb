@@ -102,6 +102,12 @@ Public Class ProgramTests
             Assert.Equal("WGS84", r(6))
         Next
         Assert.Equal(0.0, Lire(Path.Combine(d, "b.jpg"))(2))
+        ' An altitude box that cannot be read leaves the photo's altitude as it was.
+        f = Ouvrir(d)
+        f.txtAltitude.Text = ""
+        Dialogues(Sub() f.BtWriteSel.PerformClick())
+        f.Close()
+        Assert.Equal(35.5, Lire(Path.Combine(d, "a.jpg"))(2))
     End Sub
 
     ''' <summary>
@@ -142,6 +148,7 @@ Public Class ProgramTests
         Assert.Equal(4.04, CDbl(r(0)), 4)
         Assert.Equal(46.0, CDbl(r(1)), 4)
         Assert.Equal(100.0, CDbl(r(2)), 2)
+        Assert.Equal("2024:05:06 08:00:04", r(3))
         f.Close()
     End Sub
 
@@ -282,6 +289,8 @@ Public Class ProgramTests
         Assert.Equal(0, f.ListImg.Items.Count)
         Assert.Equal("", f.txtLatDeg.Text)
         Assert.Equal("", f.txt_filepath.Text)
+        f.mnuFormatD6M0S0.PerformClick()
+        Assert.Equal("D6M0S0", f.bxtFormat.Text)
         f.Close()
     End Sub
 
@@ -315,6 +324,9 @@ Public Class ProgramTests
         Assert.Equal(New Date(2006, 3, 2, 21, 6, 28).AddHours(Offset), tz.InternetTimeToVbLocalTime("Thu, 2 Mar 2006 21:06:28 +0000"))
         Assert.Equal(New Date(2007, 2, 28, 23, 46, 35).AddHours(Offset), tz.InternetTimeToVbLocalTime("2007-02-28T20:16:35-03:30"))
         Assert.Equal(New Date(2006, 3, 2, 15, 36, 28).AddHours(Offset), tz.InternetTimeToVbLocalTime("Thu, 2 Mar 2006 21:06:28 +0530"))
+        Assert.Equal(New Date(2007, 2, 28, 20, 16, 35).AddHours(Offset), tz.InternetTimeToVbLocalTime("2007-02-28T20:16:35"))
+        Assert.Equal(New Date(2006, 3, 3, 2, 6, 28).AddHours(Offset), tz.InternetTimeToVbLocalTime("Thu, 2 Mar 2006 21:06:28 EST"))
+        Assert.Equal(New Date(2006, 3, 13, 21, 6, 28), tz.Conv_SYSTEMTIMEToDate(New RwGpsExif.claTimeZone.SYSTEMTIME With {.wYear = 2006, .wMonth = 3, .wDay = 13, .wHour = 21, .wMinute = 6, .wSecond = 28}))
     End Sub
 
 End Class

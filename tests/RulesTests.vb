@@ -42,6 +42,7 @@ Public Class RulesTests
         Photo(d, "a.jpg", "2024:05:06 10:00:05")
         Dim trace As String = Path.Combine(d, "t.nme")
         File.WriteAllLines(trace, {
+            Nmea("GPRMC,075940.000,V,,,,,,,060524,,,N"),
             Nmea("GPGGA,075950.000,4500.0000,N,00300.0000,E,1,07,1.3,50.0,M,0.0,M,,"),
             Nmea("GPRMC,080000.000,A,4600.0000,N,00400.0000,E,0.1,0.0,060524,,,A"),
             Nmea("GPGGA,080000.000,4600.0000,N,00400.0000,E,1,07,1.3,100.0,M,0.0,M,,"),
@@ -80,6 +81,10 @@ Public Class RulesTests
         VerifLigne(lignes(0), "entre.jpg", 4.02, 46, 100, "2024:05:06 ; 10:00:02 ; 10:00:02")
         Assert.StartsWith("exact.jpg ; 4,100000 ; 46,000000 ; 100,00 ; 2024:05:06 ; 10:00:10 ; 10:00:10", lignes(1))
         Assert.Single(msg)
+        ' Track times whose local time falls on another day than their UTC time, either way.
+        For Each tloc As Double In {11, -14}
+            Assert.Equal(lignes, Batch(New GpsExif.Coord With {.TlocMoinsUtc = tloc}, ProgramTests.Trace(NewDir(), tloc), d))
+        Next
     End Sub
 
     <Fact>

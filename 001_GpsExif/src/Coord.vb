@@ -94,10 +94,13 @@ Public Class Coord
         _filepath = imgPath
         If ImgIsOpen() = True Then
             '   si image est deja ouverte alors rien à faire
+            Return True
         Else
             ' The bitmap is built on a temporary copy, not on the source file, because GDI+
             ' keeps the file behind a loaded Bitmap locked. Working on the copy leaves the
-            ' source free for Save to move and replace.
+            ' source free for Save to move and replace. A copy left by Read, which drops the
+            ' bitmap but keeps the path, is deleted first.
+            Close()
             _fileTemp = My.Computer.FileSystem.GetTempFileName
 
             Select Case System.IO.File.Exists(_filepath)
@@ -292,7 +295,7 @@ ErrImg:
                 '   TAG number   36868
                 iD = 36868
             Case "gps"
-                Me.WriteGpsDateAndTimeStamp(DTStrValue)
+                WriteXDateTime = Me.WriteGpsDateAndTimeStamp(DTStrValue)
                 GoTo Suite
         End Select
         ' The tag changes only in memory; nothing here writes the file. It reaches disk when
@@ -300,6 +303,7 @@ ErrImg:
         ' Write ends with Save. The "gps" id writes the GPS time stamp instead and skips this
         ' line.
         SetPropertyString(iD, DTStrValue)
+        WriteXDateTime = True
 
 Suite:
     End Function
@@ -372,7 +376,7 @@ Suite:
     ''' <summary>
     ''' Matches each top-level .jpg of RepImgPath with the track file by capture time, shows a
     ''' confirmation dialog, then writes interpolated position, altitude and GPS time into each
-    ''' matched image.
+    ''' matched image. Returns True when the dialog was confirmed and every image was written.
     ''' </summary>
     <System.Runtime.InteropServices.ComVisible(True)> _
     Function BatchWrite(ByRef FileListPath As String, ByRef RepImgPath As String, _
@@ -389,6 +393,7 @@ Suite:
         Dim nbs As Integer
         Dim ChkArrayOK As Boolean = False
         DtWhTp = ""
+        BatchWrite = False
 
         '   ouverture du fichier coordonnées (pour vérifier le format des données)
         StrRd = My.Computer.FileSystem.OpenTextFileReader(FileListPath)
@@ -418,19 +423,23 @@ Suite:
             tfa = New frmAEcrire
             tfa.ShowDialog()
             If _OkBatch = True Then
+                BatchWrite = True
                 For nc As Integer = 0 To UBound(_WriteArray)
                     ' Each line comes from MergeLgnImgCrd as "name ; lon ; lat ; alt ; date ;
                     ' image time ; track time ; folder" and is split on the same " ; "
                     ' separator, so a path containing " ; " shifts the columns. The GPS stamp
-                    ' is the image date plus the track time. "11110" writes position, altitude
-                    ' and GPS stamp and leaves the original date alone.
+                    ' is the image date plus the track time, both local, shifted back to UTC.
+                    ' "11110" writes position, altitude and GPS stamp and leaves the original
+                    ' date alone.
                     Dim Cols() As String = Split(_WriteArray(nc), " ; ")
                     DtWhTp = Cols(4) & " " & Cols(6)
+                    If Util.VerfStrDateTime(DtWhTp, False) Then DtWhTp = Util.AddDateStr(DtWhTp, -_TlocMoinsUtc)
                     ChkArrayOK = Write(Cols(7) & IO.Path.DirectorySeparatorChar & Cols(0), _
                     CDbl(Cols(1)), _
                     CDbl(Cols(2)), _
                     CDbl(Cols(3)), _
                     DtWhTp, , CrdFmt, "11110")
+                    If ChkArrayOK = False Then BatchWrite = False
                 Next
             End If
         End If
@@ -684,8 +693,8 @@ Suite:
     ''' <summary>
     ''' DthrUtc is "yyyy:MM:dd;HH:mm:ss". The time is turned into seconds, shifted by Deca hours
     ''' and rebuilt. Example: "2012:08:28;10:39:19" with Deca 2 gives 38359 + 7200 = 45559 s,
-    ''' i.e. "2012:08:28;12:39:19". The first 8 chars "yyyy:MM:" are kept as they are, and only
-    ''' the day number may change.
+    ''' i.e. "2012:08:28;12:39:19". A shift past midnight, either way, moves the date too, month
+    ''' and year included.
     ''' </summary>
     Private Function fDtHrLoc(ByVal Deca As Double, ByVal DthrUtc As String) As String
         Dim Hre As Double
@@ -709,9 +718,8 @@ Suite:
             M = S - Hre * 3600
             Min = Int(M / 60)
             Sec = Int(M - Min * 60)
-            If Hre = 25 Then
-                Hre = 24
-                J = J + 1
+            If (Hre >= 24 Or Hre < 0) AndAlso Util.VerfStrDateTime(Replace(DthrUtc, ";", " "), False) Then
+                Return Replace(Util.AddDateStr(Replace(DthrUtc, ";", " "), Deca), " ", ";")
             End If
             fDtHrLoc = QdHr & Right("00" & J, 2) & ";" & _
             Right("00" & Hre, 2) & ":" & _
@@ -1031,10 +1039,10 @@ Suite:
         StrRd1 = Nothing
         '   ouverture fichier en lecture lignes par lignes
         StrRd1 = My.Computer.FileSystem.OpenTextFileReader(FileListPath)
-        ' An exception anywhere in the loop ends the scan silently, and the points gathered so
-        ' far are returned.
-        Try
-            Do While StrRd1.EndOfStream = False
+        ' A sentence that fails to parse, such as one sent before a fix with empty position
+        ' fields, is skipped and the scan goes on.
+        Do While StrRd1.EndOfStream = False
+            Try
 
                 SgArr = Nothing
                 '   lecture ligne par ligne
@@ -1074,9 +1082,9 @@ Suite:
                         DtHr0 = DtHr1
                     End If
                 End If
-            Loop
-        Catch
-        End Try
+            Catch
+            End Try
+        Loop
 
         Try
             StrRd1.Close()
@@ -1630,7 +1638,8 @@ Suite:
             If typCrd = "Altitude" Then
                 ' The template's own Value buffer is written in place, so it needs at least
                 ' two bytes; otherwise the Catch reports the failure. A failure while writing
-                ' the value below is not reported.
+                ' the value below is thrown on, so WriteGpsCoord returns False and nothing is
+                ' saved.
                 PI.Value(0) = CByte(r.Ref)
             Else
                 PI.Value(0) = Asc(r.Ref)
@@ -1677,6 +1686,7 @@ Suite:
             ImgW.SetPropertyItem(PI)
             binT = binT
         Catch
+            Throw
         End Try
 
     End Sub
@@ -1880,10 +1890,10 @@ Suite:
         ' default. Up to three lines are shown, each cut by Lim50ppp.
         workStr = GetPropertyString(270) & " " '   ce tag contient le titre, la description et éventuellement un commentaire
         ti = Split(workStr, Chr(13) & Chr(10))
-        If UBound(ti) > 1 Then
+        If UBound(ti) > 0 Then
             Msg = Msg & Lim50ppp(Mf("Titre, Description") & ti(0) & Chr(13) & Chr(10))
             If Trim(ti(1)) <> "" Then Msg = Msg & Lim50ppp(Mf("") & ti(1) & Chr(13) & Chr(10))
-            If Trim(ti(2)) <> "" Then Msg = Msg & Lim50ppp(Mf("") & ti(2) & Chr(13) & Chr(10))
+            If UBound(ti) > 1 AndAlso Trim(ti(2)) <> "" Then Msg = Msg & Lim50ppp(Mf("") & ti(2) & Chr(13) & Chr(10))
         Else
             Msg = Msg & Lim50ppp(Mf("") & ti(0) & Chr(13) & Chr(10))
         End If
@@ -2843,6 +2853,7 @@ Suite:
         PropItems = Nothing '   libérer l'adresse
         BmeStp = Nothing '   libérer l'adresse
         Jticali = Nothing '   libérer l'adresse
+        WriteGpsDateAndTimeStamp = ColorStpOk
 
     End Function
 

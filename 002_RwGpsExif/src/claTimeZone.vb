@@ -150,9 +150,10 @@ Public Class claTimeZone
         sHour = Mid$(sIso8601, 12, 2)
         sMin = Mid$(sIso8601, 15, 2)
         sSec = Mid$(sIso8601, 18, 2)
-        ' Everything after the seconds is the zone, so a string ending at the seconds gives an
-        ' empty zone.
+        ' Everything after the seconds is the zone. A string ending at the seconds is taken as
+        ' UTC, as Rfc822TimeToLocalVbTime does.
         sTimeZone = Mid$(sIso8601, 20) 'ex: "-06:00" or "+08:30"
+        If sTimeZone = "" Then sTimeZone = "Z"
 
         dResult = DateSerial(CInt(sYear), CInt(sMonth), CInt(sDay)) & " " & TimeSerial(CInt(sHour), CInt(sMin), CInt(sSec))
         ' "Z" becomes "+00:00" so the sign and digit positions below always exist.
@@ -201,6 +202,12 @@ Public Class claTimeZone
         If InStr(1, sTimeZone, ",", vbTextCompare) = 0 Then 'wedged in form letter format
             sTimeZone = "Thu, " & sTimeZone
         End If
+
+        ' The zone names of RFC 822 become their offsets, e.g. "GMT" gives "+0000".
+        Dim sNames() As String = Split("UT GMT EST EDT CST CDT MST MDT PST PDT")
+        Dim sOffsets() As String = Split("+0000 +0000 -0500 -0400 -0600 -0500 -0700 -0600 -0800 -0700")
+        Dim iName As Integer = Array.IndexOf(sNames, UCase$(Mid$(sTimeZone, InStrRev(sTimeZone, " ") + 1)))
+        If iName >= 0 Then sTimeZone = Left$(sTimeZone, InStrRev(sTimeZone, " ")) & sOffsets(iName)
         Dim lpSystemTime As SYSTEMTIME
         InternetTimeToSystemTime(sTimeZone, lpSystemTime, 0)
 
@@ -239,7 +246,8 @@ Public Class claTimeZone
         Dim DaResult As Date
         ' The text is built month/day/year, e.g. "3/2/2006 21:06:28". Minutes and seconds are
         ' padded to two digits and the hour is not.
-        DaResult = CDate(Format(Systemtime1.wMonth, "") & "/" & Format(Systemtime1.wDay, "") & "/" & Format(Systemtime1.wYear, "") & " " & Format(Systemtime1.wHour, "") & ":" & Format(Systemtime1.wMinute, "00") & ":" & Format(Systemtime1.wSecond, "00"))
+        ' It is read in the invariant culture, which takes that order whatever the machine's.
+        DaResult = Date.Parse(Format(Systemtime1.wMonth, "") & "/" & Format(Systemtime1.wDay, "") & "/" & Format(Systemtime1.wYear, "") & " " & Format(Systemtime1.wHour, "") & ":" & Format(Systemtime1.wMinute, "00") & ":" & Format(Systemtime1.wSecond, "00"), Globalization.CultureInfo.InvariantCulture)
         Conv_SYSTEMTIMEToDate = DaResult
     End Function
 

@@ -244,7 +244,7 @@ Public Class frmEXIF
         Dim s As String = ""
         Dim rep As String = ""
 
-        OpenNewFich()
+        If Not OpenNewFich() Then Exit Sub
 
         ' Count is read before Add, so it equals the index of the row being appended.
         _PtSel = ListImg.Items.Count
@@ -572,9 +572,10 @@ Public Class frmEXIF
 
     End Sub
 
-    Public Sub OpenNewFich()
-        ' On Cancel, _filepath keeps its previous value.
+    Public Function OpenNewFich() As Boolean
+        ' On Cancel, _filepath keeps its previous value and False is returned.
         Dim dlg As New OpenFileDialog
+        OpenNewFich = False
 
         With dlg
             .Filter = "Image Files(*.jpg)|*.JPG"
@@ -582,10 +583,11 @@ Public Class frmEXIF
             'on demande à l'utilisateur le nom du fichier 
             If .ShowDialog() <> DialogResult.Cancel Then
                 _filepath = .FileName
+                OpenNewFich = True
             End If
         End With
 
-    End Sub
+    End Function
 
     Public Function GetLwFilePath(ByVal ptSel As Integer) As String
         Dim s As String
@@ -704,8 +706,9 @@ Public Class frmEXIF
         WriteLongitudeInBoxes(lon, CrdFmt)
         WriteLatitudeInBoxes(Lat, CrdFmt)
         WriteAltitudeInBoxes(Alt, CrdFmt)
-        ' This writes to the row at _PtSel, whatever row the coordinates came from.
-        ListImg.Items(_PtSel).SubItems(3).Text = CStr(Alt)
+        ' This writes to the row at _PtSel, whatever row the coordinates came from; -1, once
+        ' the list is emptied, has no row.
+        If _PtSel > -1 Then ListImg.Items(_PtSel).SubItems(3).Text = CStr(Alt)
 
         ' Ecriture DHeure Exif
         Fx = GpsExif.Util.VerfStrDateTime(xDth, True)
@@ -985,12 +988,14 @@ Public Class frmEXIF
 
     ''' <summary>
     ''' CSng parses with the current culture. Any empty or non-numeric degree, minute or second box
-    ''' throws, zeroes every output and returns False. A bad altitude alone leaves alt unchanged.
+    ''' throws, zeroes every output and returns False. A bad altitude alone leaves alt unchanged
+    ''' and clears the altitude flag of crdTyp, so that it is not written.
     ''' </summary>
     Public Function ReadCoordFromBoxes(ByRef lon As Double, ByRef lat As Double, ByRef alt As Double, ByRef gDth As String, ByRef xDth As String, ByRef crdTyp As String) As Boolean
         ' Lit les coordonnées dans les boxes et les reporte dans les variables dès
         ' que le format est valide. En cas d'Erreur: efface le contenu des variables
         Dim SgnRefLon, SgnRefLat, SgnRefAlt As Double
+        Dim AltLue As Boolean = True
 
         ReadCoordFromBoxes = False
 
@@ -1006,6 +1011,7 @@ Public Class frmEXIF
             Try
                 alt = SgnRefAlt * CSng(txtAltitude.Text)
             Catch
+                AltLue = False
             End Try
             Try
                 ' The pickers are read even while PickerVide hides them, so they return the last
@@ -1019,6 +1025,7 @@ Public Class frmEXIF
             End Try
 
             crdTyp = getCType()
+            If Not AltLue Then crdTyp = Mid(crdTyp, 1, 2) & "0" & Mid(crdTyp, 4)
             ReadCoordFromBoxes = True
         Catch
             lat = 0
@@ -1113,8 +1120,10 @@ Public Class frmEXIF
         Dim ip As Image = Nothing
 
         Try
-            Pict.Image = ip
+            ' The previous preview is disposed, else each photo shown keeps its bitmap.
+            ip = Pict.Image
             Pict.Image = Nothing
+            ip.Dispose()
         Catch ex As Exception
 
         End Try
