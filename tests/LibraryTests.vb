@@ -96,7 +96,7 @@ Public Class LibraryTests
         Dim p As String = Photo(d, "a.jpg")
         Dim c As New GpsExif.Coord With {.TlocMoinsUtc = 2}
         Dim lignes = RulesTests.Batch(c, ProgramTests.Trace(NewDir(), 2), d)
-        RulesTests.VerifLigne(lignes.Single(), "a.jpg", 4.04, 46, 100, "2024:05:06 ; 10:00:04 ; 10:00:04")
+        RulesTests.VerifLigne(lignes.Single(), "a.jpg", 4.04, 46, 104, "2024:05:06 ; 10:00:04 ; 10:00:04")
         Assert.EndsWith(" ; " & d, lignes.Single())
         Assert.Equal(0.0, Lire(p)(0))
     End Sub

@@ -143,11 +143,11 @@ Public Class ProgramTests
                                 Cliquer("BtValider")(x)
                             End Sub)
         Assert.Equal(3, msg.Count)
-        RulesTests.VerifLigne(lignes.Single(), "a.jpg", 4.04, 46, 100, "2024:05:06 ; 10:00:04 ; 10:00:04")
+        RulesTests.VerifLigne(lignes.Single(), "a.jpg", 4.04, 46, 104, "2024:05:06 ; 10:00:04 ; 10:00:04")
         Dim r = Lire(p)
         Assert.Equal(4.04, CDbl(r(0)), 4)
         Assert.Equal(46.0, CDbl(r(1)), 4)
-        Assert.Equal(100.0, CDbl(r(2)), 2)
+        Assert.Equal(104.0, CDbl(r(2)), 2)
         Assert.Equal("2024:05:06 08:00:04", r(3))
         f.Close()
     End Sub

@@ -51,8 +51,8 @@ Public Class RulesTests
             Nmea("GPGGA,080010.000,4630.0000,S,00430.0000,W,1,07,1.3,110.0,M,0.0,M,,") & "0"})
         Dim points() As String = Nothing
         Dim lignes = Batch(New GpsExif.Coord With {.TlocMoinsUtc = 2}, trace, d, points)
-        Assert.Equal({"2024:05:06;08:00:00;4;46;50", "2024:05:06;08:00:10;-4,5;-46,5;100"}, points)
-        VerifLigne(lignes.Single(), "a.jpg", -0.25, -0.25, 75, "2024:05:06 ; 10:00:05 ; 10:00:05")
+        Assert.Equal({"2024:05:06;08:00:00;4;46;100", "2024:05:06;08:00:10;-4,5;-46,5;100"}, points)
+        VerifLigne(lignes.Single(), "a.jpg", -0.25, -0.25, 100, "2024:05:06 ; 10:00:05 ; 10:00:05")
     End Sub
 
     <Fact>
@@ -78,8 +78,8 @@ Public Class RulesTests
         Dim msg As List(Of String) = Nothing
         Dim lignes = Batch(New GpsExif.Coord With {.TlocMoinsUtc = 2}, ProgramTests.Trace(NewDir(), 2), d, msg:=msg)
         Assert.Equal(2, lignes.Length)
-        VerifLigne(lignes(0), "entre.jpg", 4.02, 46, 100, "2024:05:06 ; 10:00:02 ; 10:00:02")
-        Assert.StartsWith("exact.jpg ; 4,100000 ; 46,000000 ; 100,00 ; 2024:05:06 ; 10:00:10 ; 10:00:10", lignes(1))
+        VerifLigne(lignes(0), "entre.jpg", 4.02, 46, 102, "2024:05:06 ; 10:00:02 ; 10:00:02")
+        Assert.StartsWith("exact.jpg ; 4,100000 ; 46,000000 ; 110,00 ; 2024:05:06 ; 10:00:10 ; 10:00:10", lignes(1))
         Assert.Single(msg)
         ' Track times whose local time falls on another day than their UTC time, either way.
         For Each tloc As Double In {11, -14}

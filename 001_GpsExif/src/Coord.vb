@@ -997,7 +997,8 @@ Suite:
     ''' Only sentences whose checksum matches are used. RMC gives date, latitude and longitude;
     ''' GGA gives latitude, longitude and altitude. Nothing is stored until each type has been
     ''' seen once. After that, every valid RMC or GGA stores a point from the latest date, time,
-    ''' position and altitude, as "yyyy:MM:dd;HH:mm:ss;lon;lat;alt".
+    ''' position and altitude, as "yyyy:MM:dd;HH:mm:ss;lon;lat;alt"; one of the same second
+    ''' replaces it.
     ''' </summary>
     Private Function GetNmeaLCoordArray(ByVal FileListPath As String) As String()
         '   balayer tout le fichier à la recherche des lignes de coordonnées
@@ -1080,6 +1081,10 @@ Suite:
                         ToutArray(L) = DtHr1 & ";" & CStr(DoLoth) & ";" & CStr(DoLath) & ";" & CStr(DoAlth)
                         L = L + 1
                         DtHr0 = DtHr1
+                    Else
+                        ' A sentence of the same second updates its point, so a GGA that follows
+                        ' the RMC gives the point its own altitude.
+                        ToutArray(L - 1) = DtHr1 & ";" & CStr(DoLoth) & ";" & CStr(DoLath) & ";" & CStr(DoAlth)
                     End If
                 End If
             Catch
