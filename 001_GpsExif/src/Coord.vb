@@ -1078,14 +1078,12 @@ Suite:
                     End If
                     DtHr1 = CStr(Dat) & ";" & CStr(Hre)
                     If DtHr1 <> DtHr0 Then
-                        ToutArray(L) = DtHr1 & ";" & CStr(DoLoth) & ";" & CStr(DoLath) & ";" & CStr(DoAlth)
                         L = L + 1
                         DtHr0 = DtHr1
-                    Else
-                        ' A sentence of the same second updates its point, so a GGA that follows
-                        ' the RMC gives the point its own altitude.
-                        ToutArray(L - 1) = DtHr1 & ";" & CStr(DoLoth) & ";" & CStr(DoLath) & ";" & CStr(DoAlth)
                     End If
+                    ' A sentence of the same second updates its point, so a GGA that follows
+                    ' the RMC gives the point its own altitude.
+                    ToutArray(L - 1) = DtHr1 & ";" & CStr(DoLoth) & ";" & CStr(DoLath) & ";" & CStr(DoAlth)
                 End If
             Catch
             End Try
