@@ -1310,7 +1310,7 @@ Suite:
         PI.Value(3) = CByte(Mid(GpsVers, 7, 1))
         PI.Id = 0 '  addr
         PI.Len = 4  ' Count
-        PI.Type = 1 'datatype byte unsigned
+        PI.Type = ExifDataTypes.UnsignedByte
         '   écrire en mémoire la modif de l'image
         _imgTmp.SetPropertyItem(PI)
         PIList = Nothing
@@ -1335,7 +1335,7 @@ Suite:
             cpi.Id = 36864   '  addr ExifVersion
             cpi.Len = TempsBinaire.Length
             cpi.Value = TempsBinaire
-            cpi.Type = 1
+            cpi.Type = ExifDataTypes.UnsignedByte
             _imgTmp.SetPropertyItem(cpi)
             CreExifVersion = True
         Catch
@@ -1621,15 +1621,15 @@ Suite:
             Case "Latitude"
                 typ.Id = 1
                 typ.len = 2
-                typ.type = 2
+                typ.type = ExifDataTypes.AsciiString
             Case "Longitude"
                 typ.Id = 3
                 typ.len = 2
-                typ.type = 2
+                typ.type = ExifDataTypes.AsciiString
             Case "Altitude"
                 typ.Id = 5
                 typ.len = 1
-                typ.type = 1
+                typ.type = ExifDataTypes.UnsignedByte
         End Select
 
         '   écriture du code "N S ou E W "
@@ -1658,15 +1658,15 @@ Suite:
             Case "Latitude"
                 typ.Id = 2
                 typ.len = 24
-                typ.type = 5
+                typ.type = ExifDataTypes.UnsignedRational
             Case "Longitude"
                 typ.Id = 4
                 typ.len = 24
-                typ.type = 5
+                typ.type = ExifDataTypes.UnsignedRational
             Case "Altitude"
                 typ.Id = 6
                 typ.len = 8
-                typ.type = 5
+                typ.type = ExifDataTypes.UnsignedRational
         End Select
 
         ' binT starts with a single byte that TransfByte overwrites, since TransfByte treats a
@@ -2203,7 +2203,7 @@ Suite:
             For Each lon In PAr
                 '   rechercher l'identifiant de la référence de longitude
                 If lon.Id = 3 Then
-                    If lon.Type = 2 And lon.Len = 2 Then
+                    If lon.Type = ExifDataTypes.AsciiString And lon.Len = 2 Then
                         '   identifiant, type et longueur des données cohérents
                         binLWord = True
                         Exit For
@@ -2224,7 +2224,7 @@ Suite:
                 '   l'adresse correcte 4 (longitude) est recherchée dans les tags
                 If lon.Id = 4 Then
                     '   le codage des données est vérifié aussi
-                    If lon.Type = 5 And lon.Len = 24 Then
+                    If lon.Type = ExifDataTypes.UnsignedRational And lon.Len = 24 Then
                         binLWord = True
                         Exit For
                     Else
@@ -2358,7 +2358,7 @@ Suite:
         '   recherche du tag GpsVersionID (addr 0, type 1, longueur 4)
         For Each binry In PAr
             If binry.Id = 0 Then
-                If binry.Type = 1 And binry.Len = 4 Then
+                If binry.Type = ExifDataTypes.UnsignedByte And binry.Len = 4 Then
                     bmp = True
                     Exit For
                 End If
@@ -2478,7 +2478,7 @@ Suite:
                 '   rechercher l'identifiant de la référence de latitude
                 If PA.Id = 1 Then
                     '   identifiant, type et longueur des données cohérents
-                    If PA.Type = 2 And PA.Len = 2 Then
+                    If PA.Type = ExifDataTypes.AsciiString And PA.Len = 2 Then
                         binLWord = True
                         Exit For
                     Else
@@ -2500,7 +2500,7 @@ Suite:
                 '   l'adresse correcte 2 (latitude) est recherchée dans les tags
                 If PA.Id = 2 Then
                     '   le codage des données est vérifié aussi
-                    If PA.Type = 5 And PA.Len = 24 Then
+                    If PA.Type = ExifDataTypes.UnsignedRational And PA.Len = 24 Then
                         binLWord = True
                         Exit For
                     Else
@@ -2601,7 +2601,7 @@ Suite:
             '   chercher le tag 7 (GpsTimeStamp, 3 rationnels)
             For Each PI In PAR
                 If PI.Id = 7 Then
-                    If PI.Type = 5 And PI.Len = 24 Then
+                    If PI.Type = ExifDataTypes.UnsignedRational And PI.Len = 24 Then
                         OkGps = True
                         Exit For
                     End If
@@ -2674,7 +2674,7 @@ Suite:
             '   référence d'altitude : tag 5, type 1, longueur 1
             For Each alt In PropAref
                 If alt.Id = 5 Then
-                    If alt.Type = 1 And alt.Len = 1 Then
+                    If alt.Type = ExifDataTypes.UnsignedByte And alt.Len = 1 Then
                         bedt = True
                         Exit For
                     End If
@@ -2693,7 +2693,7 @@ Suite:
             For Each alt In PropAref
                 '   altitude : tag 6, type 5, longueur 8
                 If alt.Id = 6 Then
-                    If alt.Type = 5 And alt.Len = 8 Then
+                    If alt.Type = ExifDataTypes.UnsignedRational And alt.Len = 8 Then
                         bedt = True
                         Exit For
                     End If
@@ -2836,7 +2836,7 @@ Suite:
 
         TempsBinaire = New Byte(0) {}
         Try
-            BmeStp.Type = 5  'datatype rationnel
+            BmeStp.Type = ExifDataTypes.UnsignedRational
             BmeStp.Id = 7  '   addr
             BmeStp.Len = 24
             TempsBinaire = TransfByte(TempsBinaire, Heures)
@@ -2877,7 +2877,7 @@ Suite:
         bmePI = img.GetPropertyItem(36864)
         Try
             '   écriture de la référence
-            bmePI.Type = 1
+            bmePI.Type = ExifDataTypes.UnsignedByte
             bmePI.Len = 2
             bmePI.Value(0) = Asc(ref)
             bmePI.Value(1) = 0
@@ -2890,7 +2890,7 @@ Suite:
                 InitVal = bmePI.Id
                 InitType = bmePI.Type
                 InitLen = bmePI.Len
-                If InitType = 1 And InitLen = 4 Then
+                If InitType = ExifDataTypes.UnsignedByte And InitLen = 4 Then
                     Exit For
                 Else
                     img.RemovePropertyItem(0)
@@ -2900,7 +2900,7 @@ Suite:
 
         bmePI.Id = 2
         bmePI.Len = 24
-        bmePI.Type = 5
+        bmePI.Type = ExifDataTypes.UnsignedRational
 
         For j = 0 To 3
             For I = 0 To 3
@@ -2939,7 +2939,7 @@ Suite:
         BmePrtf.Id = 40091
         BmePrtf.Len = TempsBinaire.Length
         BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = 1
+        BmePrtf.Type = ExifDataTypes.UnsignedByte
         _imgTmp.SetPropertyItem(BmePrtf)
 
         '   commentaires
@@ -2947,7 +2947,7 @@ Suite:
         BmePrtf.Id = 40092
         BmePrtf.Len = TempsBinaire.Length
         BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = 1
+        BmePrtf.Type = ExifDataTypes.UnsignedByte
         _imgTmp.SetPropertyItem(BmePrtf)
 
         '   auteur
@@ -2955,7 +2955,7 @@ Suite:
         BmePrtf.Id = 40093
         BmePrtf.Len = TempsBinaire.Length
         BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = 1
+        BmePrtf.Type = ExifDataTypes.UnsignedByte
         _imgTmp.SetPropertyItem(BmePrtf)
 
         '   mots clés
@@ -2963,7 +2963,7 @@ Suite:
         BmePrtf.Id = 40094
         BmePrtf.Len = TempsBinaire.Length
         BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = 1
+        BmePrtf.Type = ExifDataTypes.UnsignedByte
         _imgTmp.SetPropertyItem(BmePrtf)
 
         '   sujet
@@ -2971,7 +2971,7 @@ Suite:
         BmePrtf.Id = 40095
         BmePrtf.Len = TempsBinaire.Length
         BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = 1
+        BmePrtf.Type = ExifDataTypes.UnsignedByte
         _imgTmp.SetPropertyItem(BmePrtf)
 
     End Sub
@@ -3326,7 +3326,7 @@ Suite:
         Dim OkW As Boolean = False
         Dim PropItems As PropertyItem()
         Dim ExTagL As Short
-        Dim ExTagT As Short = 2 '   type ascii
+        Dim ExTagT As Short = ExifDataTypes.AsciiString
         ExTagL = 0
 
         PropItems = _imgTmp.PropertyItems
@@ -3444,7 +3444,7 @@ Suite:
                 rtrn = "   length: " & bid.Len.ToString() & " bytes"
                 listBox.Items.Add(rtrn)
 
-                If bid.Type = 2 Then
+                If bid.Type = ExifDataTypes.AsciiString Then
                     rtrn = "   Value: " & ENC.GetString(bid.Value)
                     listBox.Items.Add(rtrn)
                 End If
