@@ -73,14 +73,11 @@ Public Class Coord
         Dim imgcodecInfo As Imaging.ImageCodecInfo
         Dim myEncoder As Imaging.Encoder
         Dim myEncoderParameters As EncoderParameters
-        Dim fileExt As String
         Dim imgTemp As Image = Nothing
 
         myEncoder = System.Drawing.Imaging.Encoder.Transformation
-        fileExt = imgPath.Substring(imgPath.LastIndexOf(".") + 1).ToLower
         imgcodecInfo = GetEncoderInfo("image/jpeg")
         myEncoderParameters = New EncoderParameters(1)
-        Dim KeepImgOpen As Boolean = False
 
         ' A different path releases the current image and its temp copy. The same path keeps
         ' the bitmap already loaded, so tag changes made in memory since the last Save survive
@@ -136,7 +133,6 @@ Public Class Coord
                     Try
                         '   charger l'image à traiter
                         _imgTmp = New Drawing.Bitmap(_fileTemp)
-                        _imgTmp.GetType()
                     Catch
                         GoTo ErrImg
                     End Try
@@ -277,9 +273,7 @@ ErrImg:
     <System.Runtime.InteropServices.ComVisible(True)> _
     Function WriteXDateTime(ByVal filepath As String, ByVal DTStrValue As String, Optional ByVal dateTimeId As String = "Org") As Boolean
 
-        Dim ENC As System.Text.Encoding
         Dim iD As Integer = 0
-        ENC = System.Text.Encoding.Default
 
         '   ouvrir l'image 
         Open(filepath)
@@ -624,7 +618,6 @@ Suite:
         Dim ImgDirPath As String
         Dim WriteLgn As String
         Dim CoordPath As String
-        Dim CoordScanPath As String
         Dim LgnImg As String
         Dim nbw As Integer
         Dim NCh As Integer
@@ -638,7 +631,6 @@ Suite:
         ImgPath = Application.StartupPath & "\CoordToWrite.txt"
         CoordPath = Application.StartupPath & "\SeeCoordList.txt"
         ImgDirPath = Application.StartupPath & "\SeeImagList.txt"
-        CoordScanPath = ""
         LgnImg = ""
         OkChk = False
 
@@ -778,7 +770,6 @@ Suite:
         Dim ValOK As Boolean = False
         StrDtIm = ""
         Dim nDeb As Integer
-        Dim nFin As Integer = 0
         StrDtRf = ""
         LgnCrd1 = ""
         LgnCrd2 = ""
@@ -892,9 +883,6 @@ Suite:
         Dim OaCrd2 As Double
         Dim OaImg As Double
         Dim RepImgPath As String
-        Dim DthrCrd1 As Date
-        DthrCrd1 = Nothing
-        Dim DtImgUtc As Date
         Dim Ratio As Double
         Dim Lat1 As Double
         Dim Lat2 As Double
@@ -909,7 +897,6 @@ Suite:
         DatImg = Nothing
         Dim HreImg As String = Nothing
         RepImgPath = ""
-        DtImgUtc = Nothing
 
         ' Each line gets one more empty field, so the Split below yields a trailing element
         ' even for a line that ends right after its last value.
@@ -925,13 +912,11 @@ Suite:
         DatImg = Zon(0)
         HreImg = Zon(1)
         RepImgPath = My.Computer.FileSystem.GetParentPath(Zon(2))
-        DtImgUtc = DateAdd(DateInterval.Hour, -_TlocMoinsUtc, DtImg)
         Dim OaIntrp As Double
         ' Equal dates copy the matching track line. The Else branch never divides by zero,
         ' because there the two dates differ.
         If DtCrd1 = DtCrd2 Then
             '   conserver les coordonnées de la ligne qui coïncide avec l'image
-            DthrCrd1 = DtCrd1
             Lgn = LgnCrd1
             Col = Split(Lgn, ";")
             HreCrd = Util.AddDateStr(DatImg & " " & Col(1), _TlocMoinsUtc)
@@ -943,7 +928,6 @@ Suite:
             '   interpolation linéaire entre les deux lignes de coordonnées
             OaCrd1 = DtCrd1.ToOADate
             OaCrd2 = DtCrd2.ToOADate
-            DtImgUtc = DateAdd(DateInterval.Hour, _TlocMoinsUtc, DtImg)
             OaImg = DtImg.ToOADate
             Col = Nothing
             Col = Split(LgnCrd1, ";")
@@ -1004,22 +988,15 @@ Suite:
         '   balayer tout le fichier à la recherche des lignes de coordonnées
 
         Dim DoAlth As Double
-        Dim Fmt As String
-        Dim StrCh As String
         Dim Dat As String
         Dim DtHr1 As String
         Dim StrRd1 As System.IO.StreamReader
-        Dim CrdSdum As String
         Dim Hre As String
         Dim DoLath As Double
         Dim lgn As String
         Dim DoLoth As Double
-        Dim cnb As Integer
         Dim ToutArray() As String = Nothing
         lgn = ""
-        Fmt = "D0M4S0"
-        StrCh = "11110"
-        cnb = 0
         Dim OkNmeaT As Boolean
         Dim OkNmeaS As Boolean
         Dim L As Integer
@@ -1028,8 +1005,6 @@ Suite:
         DoLoth = 0
         DoLath = 0
         DoAlth = 0
-        CrdSdum = ""
-        Dim DtGps As String = ""
         Hre = ""
         Dat = ""
         DtHr1 = ""
@@ -1076,7 +1051,7 @@ Suite:
                     Else
                         ReDim Preserve ToutArray(L)
                     End If
-                    DtHr1 = CStr(Dat) & ";" & CStr(Hre)
+                    DtHr1 = Dat & ";" & Hre
                     If DtHr1 <> DtHr0 Then
                         L = L + 1
                         DtHr0 = DtHr1
@@ -1117,7 +1092,6 @@ Suite:
         Dim StrH As String
         Dim lgnIn As String
         Dim Lng1 As Integer
-        Dim J As Integer
         Dim ToutArray() As String
         Dim SgArr() As String = Nothing
         SgArr2 = Nothing
@@ -1126,7 +1100,6 @@ Suite:
         Lng1 = 0
         StrH = ""
         StrD = ""
-        J = 0
         StrRd1 = Nothing
 
         Try
@@ -1300,7 +1273,6 @@ Suite:
         '   créer une version GPSversion de base   tag   "2.2.0.0"
         Dim PI As PropertyItem
         Dim PIList As PropertyItem() = _imgTmp.PropertyItems
-        Dim PIList2 As PropertyItem() = _imgTmp.PropertyItems
         PI = PIList(0)
         PI.Value = New Byte(3) {}
         '   valoriser le tag gpsversion id (addr 0, type 1, longueur 4)
@@ -1315,7 +1287,6 @@ Suite:
         _imgTmp.SetPropertyItem(PI)
         PIList = Nothing
         PI = Nothing
-        PIList2 = Nothing
 
     End Sub
 
@@ -1327,7 +1298,6 @@ Suite:
     Private Function CreExifVersion(ByVal v As String) As Boolean
 
         Dim bpi As PropertyItem() = _imgTmp.PropertyItems
-        Dim bpi2 As PropertyItem() = _imgTmp.PropertyItems
         Try
             '----gerer erreur si tentative d'écrire sans avoir lu----
             Dim cpi As PropertyItem = bpi(0)
@@ -1342,7 +1312,6 @@ Suite:
             CreExifVersion = False
         End Try
         bpi = Nothing
-        bpi2 = Nothing
 
     End Function
 
@@ -1461,12 +1430,10 @@ Suite:
         '   CrdTyp : 1-lon, 2-lat, 3-alt, 4-date gps, 5-date originale
 
         Dim UtmEst As Double
-        Dim StrNul As String
         Dim UtmNord As Double
         Dim FmtOK As Boolean
         Dim oWsng3c As Rat3Coord = IniRatCoord()
         FmtOK = False
-        StrNul = Nothing
         UtmEst = 0
         UtmNord = 0
 
@@ -1501,7 +1468,6 @@ Suite:
         End If
 
         Dim WrU3c As USng3Coord
-        Dim oU As Util
         Try
             '   convertir les coordonnées signées en valeur + lettre
             WrU3c = SgnToCar(lon, lat, alt, wCrdfmt)
@@ -1522,11 +1488,9 @@ Suite:
             End If
 
             '   calcul et écriture des coordonnées UTM
-            oU = New Util
             ' The UTM lines are rewritten on every call, whatever the flags, from lon and lat
             ' as passed; writeUtm_E_N skips zero values.
             frmLLtoUTM.LL_To_UTM(lon, lat, UtmEst, UtmNord, -1)
-            oU = Nothing
             writeUtm_E_N(UtmEst, UtmNord)
 
             '----------altitude
@@ -1604,16 +1568,11 @@ Suite:
     Private Sub WriteRatCoord(ByVal typCrd As String, ByRef ImgW As System.Drawing.Image, ByVal r As Rat3Coord)
         '   écriture des coordonnées dans une image
 
-        Dim Rf1 As Boolean
         Dim binT As Byte()
-        Dim Elogi As Boolean
-        Dim OkW1 As Boolean = True
-        Elogi = False
         Dim PI As Imaging.PropertyItem
         Dim PA As Imaging.PropertyItem() = ImgW.PropertyItems
 
         PI = PA(0)
-        Rf1 = False
 
         Dim typ As ExifTag
 
@@ -1673,24 +1632,19 @@ Suite:
         ' one-element array as empty.
         binT = New Byte(0) {}
 
-        Try
-            PI.Type = typ.type
-            PI.Id = typ.Id
-            PI.Len = typ.len
-            binT = TransfByte(binT, CUInt(r.Deg.Num))
-            binT = TransfByte(binT, CUInt(r.Deg.Den))
-            If typCrd <> "Altitude" Then
-                binT = TransfByte(binT, CUInt(r.Min.Num))
-                binT = TransfByte(binT, CUInt(r.Min.Den))
-                binT = TransfByte(binT, CUInt(r.Sec.Num))
-                binT = TransfByte(binT, CUInt(r.Sec.Den))
-            End If
-            PI.Value = binT
-            ImgW.SetPropertyItem(PI)
-            binT = binT
-        Catch
-            Throw
-        End Try
+        PI.Type = typ.type
+        PI.Id = typ.Id
+        PI.Len = typ.len
+        binT = TransfByte(binT, CUInt(r.Deg.Num))
+        binT = TransfByte(binT, CUInt(r.Deg.Den))
+        If typCrd <> "Altitude" Then
+            binT = TransfByte(binT, CUInt(r.Min.Num))
+            binT = TransfByte(binT, CUInt(r.Min.Den))
+            binT = TransfByte(binT, CUInt(r.Sec.Num))
+            binT = TransfByte(binT, CUInt(r.Sec.Den))
+        End If
+        PI.Value = binT
+        ImgW.SetPropertyItem(PI)
 
     End Sub
 
@@ -1746,15 +1700,11 @@ Suite:
         myImageCodecInfo = GetEncoderInfo("image/jpeg")
 
         '   copier l'image en temp
-        Dim OkImg As Boolean
         Dim ImageSauv As String
         Dim ImageTemp As String = My.Computer.FileSystem.GetTempFileName
         ImageSauv = My.Computer.FileSystem.SpecialDirectories.Temp _
         & "\" & My.Computer.FileSystem.GetName(_filepath) & ".bak"
-        OkImg = False
-        Dim chng As Integer
         Dim Ok1 As Boolean = True
-        chng = 0
 
         If System.IO.File.Exists(ImageSauv) = True Then
             System.IO.File.Delete(ImageSauv)
@@ -1823,23 +1773,16 @@ Suite:
     Private Function ReadAllTagsExif(ByVal imgpath As String) As String
         Dim NbH As Long
         Dim NbL As Long
-        Dim Ste1 As Boolean
-        Dim General As String
-        Dim ENC As System.Text.Encoding
         Dim ti() As String
         Dim Msg2 As String
         Dim Msg4 As String
         Dim Msg As String
-        Dim Ste2 As Boolean
         Dim PI As Imaging.PropertyItem
         Dim iD As Integer
         Dim workStr As String = ""
         Msg = ""
-        ENC = System.Text.Encoding.Default
         PI = Nothing
-        Ste2 = False
         Msg2 = ""
-        Ste1 = False
         Dim Blanc As String = " "
         Msg4 = ""
 
@@ -1949,13 +1892,13 @@ Suite:
         Msg = Msg & Mf("Orientation") & workStr & Chr(13) & Chr(10)
 
 
-        General = GetDateTimeOrg(Msg4)
+        GetDateTimeOrg(Msg4)
         Msg = Msg & Msg4
 
-        General = GetDateTimeMdf(Msg4)
+        GetDateTimeMdf(Msg4)
         Msg = Msg & Msg4
 
-        General = GetDateTimeDig(Msg4)
+        GetDateTimeDig(Msg4)
         Msg = Msg & Msg4
 
         Try
@@ -2190,12 +2133,10 @@ Suite:
         Dim PAr As PropertyItem() = _imgTmp.PropertyItems
 
         Try
-            Dim bedt As Boolean
             Dim binLWord As Boolean
             Dim wngc As New Rat3Coord
             Dim ReturnValue As New Sng1Coord
             binLWord = False
-            bedt = False
             lgn = ""
             binLWord = False
             ReturnValue.Ref = ""
@@ -2209,7 +2150,6 @@ Suite:
                         Exit For
                     Else
                         '   données non cohérentes
-                        bedt = True
                     End If
                 End If
             Next
@@ -2228,7 +2168,6 @@ Suite:
                         binLWord = True
                         Exit For
                     Else
-                        bedt = True
                     End If
                 End If
             Next
@@ -2463,13 +2402,10 @@ Suite:
         Dim PC As PropertyItem() = _imgTmp.PropertyItems
 
         Try
-            Dim bedt As Boolean
             Dim binLWord As Boolean
             Dim ExifTemp As New Rat3Coord
             Dim ReturnValue_Signe_Rat3 As New Sng1Coord
             binLWord = False
-            bedt = False
-            Dim eTag As ExifTag = Nothing
             lgn = ""
             binLWord = False
             ReturnValue_Signe_Rat3.Ref = ""
@@ -2483,7 +2419,6 @@ Suite:
                         Exit For
                     Else
                         '   données non cohérentes
-                        bedt = True
                     End If
                 End If
             Next
@@ -2504,7 +2439,6 @@ Suite:
                         binLWord = True
                         Exit For
                     Else
-                        bedt = True
                     End If
                 End If
             Next
@@ -2560,13 +2494,9 @@ Suite:
         Dim DtGps As String
         Dim ReturnStr As String
         Dim ENC As System.Text.Encoding = System.Text.Encoding.Default
-        Dim dstr As Integer
         Dim PI As System.Drawing.Imaging.PropertyItem = Nothing
-        Dim I As Integer
         Dim PAR As PropertyItem() = _imgTmp.PropertyItems
         ReturnStr = ""
-        dstr = 0
-        I = 0
 
         Dim hDen As Single
         Dim mDen As Single
@@ -2577,8 +2507,6 @@ Suite:
         Dim SecGps As Single
 
         Try
-            Dim UTMpos As New Rat3Coord
-            Dim CrdTemp As New Sng1Coord
 
             OkGps = False
             DtGps = ""
@@ -2801,38 +2729,23 @@ Suite:
     <System.Runtime.InteropServices.ComVisible(False)> _
     Private Function WriteGpsDateAndTimeStamp(ByVal SValue As String) As Boolean
         'écriture de l'heure au format gps (tag 7)
-        Dim ValueTempStr As String
-        Dim ValueVide As String
-        Dim EnCry As System.Text.Encoding
         Dim TempsBinaire() As Byte
         Dim Heures As UInt32
         Dim mimimuN As UInt32 '   minutes 
-        Dim N As Integer
         Dim ColorStpOk As Boolean = False
-        Dim OkStp As Boolean
         Dim BmeStp As PropertyItem
         Dim PropItems As PropertyItem() = _imgTmp.PropertyItems
 
         BmeStp = PropItems(0)
         '   10 chars "2009:06:04"
-        ValueTempStr = Mid(SValue, 1, 10)
-        Dim bme As PropertyItem()
         Dim Secondes As UInt32
         Dim SecMetR As UInt32
-        Dim Jticali As Byte() = System.Text.Encoding.ASCII.GetBytes(ValueTempStr)
-        ReDim Preserve Jticali(10)
-        Jticali(10) = 0
 
-        EnCry = System.Text.Encoding.Default
-        bme = Nothing
-        OkStp = False
-        ValueVide = ""
-        N = 0
 
         Heures = CUInt(Mid(SValue, 12, 2))
         mimimuN = CUInt(Mid(SValue, 15, 2))
         Secondes = CUInt(Mid(SValue, 18, 2))
-        SecMetR = CUInt(1)
+        SecMetR = 1
 
         TempsBinaire = New Byte(0) {}
         Try
@@ -2855,7 +2768,6 @@ Suite:
 
         PropItems = Nothing '   libérer l'adresse
         BmeStp = Nothing '   libérer l'adresse
-        Jticali = Nothing '   libérer l'adresse
         WriteGpsDateAndTimeStamp = ColorStpOk
 
     End Function
@@ -2867,12 +2779,9 @@ Suite:
         Dim j As Integer
         Dim I As Integer
         Dim InitLen As Integer
-        Dim inBase As Boolean
         Dim bmePI As PropertyItem
-        Dim InitVal As Integer = -1
         Dim InitType As Short = -1
         InitLen = -1
-        inBase = True
 
         bmePI = img.GetPropertyItem(36864)
         Try
@@ -2887,7 +2796,6 @@ Suite:
 
         For Each bmePI In img.PropertyItems
             If bmePI.Id = 0 Then
-                InitVal = bmePI.Id
                 InitType = bmePI.Type
                 InitLen = bmePI.Len
                 If InitType = ExifDataTypes.UnsignedByte And InitLen = 4 Then
@@ -3068,11 +2976,9 @@ Suite:
         Dim retStr As String
         Dim fmtR As String
         Dim reconvFmt As String
-        Dim defFmt As String
         Dim X1 As Boolean
         Dim lgr As String = ""
         X1 = True
-        defFmt = "no"
         fmtR = ""
         reconvFmt = ""
 
@@ -3111,17 +3017,12 @@ Suite:
     ByVal typCrd As String, ByVal ref As String, ByVal valIn As Double, _
     ByVal fmtCoord As String) As Rat3Coord
         '----création des coordonnées rationnelles selon le format
-        Dim Sgecim As Single
-        Dim Sgenti As Single
         Dim Sgizle As Single
         Dim smthrg As Double
         Dim msYnger As Rat3Coord = IniRatCoord()
 
-        Sgecim = CSng(1)
-        Sgenti = CSng(1)
         Dim xd As Double
         Dim hgy As Double
-        Dim Valhil As Double = CSng(0)
         ' stocker le ref
         msYnger.Ref = ref
 
@@ -3164,12 +3065,12 @@ Suite:
         'initialise les valeurs d'une coordonnée rationnelle
 
         IniRatCoord.Ref = ""
-        IniRatCoord.Deg.Num = CInt(0)
-        IniRatCoord.Min.Num = CInt(0)
-        IniRatCoord.Sec.Num = CInt(0)
-        IniRatCoord.Deg.Den = CInt(1)
-        IniRatCoord.Min.Den = CInt(1)
-        IniRatCoord.Sec.Den = CInt(1)
+        IniRatCoord.Deg.Num = 0
+        IniRatCoord.Min.Num = 0
+        IniRatCoord.Sec.Num = 0
+        IniRatCoord.Deg.Den = 1
+        IniRatCoord.Min.Den = 1
+        IniRatCoord.Sec.Den = 1
 
     End Function
 
@@ -3325,22 +3226,18 @@ Suite:
         Dim BmeStp As PropertyItem
         Dim OkW As Boolean = False
         Dim PropItems As PropertyItem()
-        Dim ExTagL As Short
-        Dim ExTagT As Short = ExifDataTypes.AsciiString
-        ExTagL = 0
 
         PropItems = _imgTmp.PropertyItems
         BmeStp = PropItems(0)
 
         Dim TempsBinaire As Byte() = System.Text.Encoding.ASCII.GetBytes(SValue & Chr(0))
 
-        ExTagL = Len(SValue) + 1 '   taille du champs
         Try
             '   écrire valeur
             BmeStp.Id = tID  '   addr
             BmeStp.Len = TempsBinaire.Length
             BmeStp.Value = TempsBinaire
-            BmeStp.Type = ExTagT
+            BmeStp.Type = ExifDataTypes.AsciiString
             _imgTmp.SetPropertyItem(BmeStp)
             OkW = True
 

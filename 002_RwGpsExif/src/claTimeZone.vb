@@ -102,7 +102,7 @@ Public Class claTimeZone
     ''' </summary>
     Friend Shared Function GetTlocMoinsUtc() As Long
 
-        Dim Bias, DecaleStandard, TlocMoinsUtc As Long
+        Dim DecaleStandard, TlocMoinsUtc As Long
         Dim lpTimeZoneInformation As TIME_ZONE_INFORMATION
         Dim Resultat As Long
         Resultat = GetTimeZoneInformation(lpTimeZoneInformation)

@@ -45,7 +45,6 @@ Public Class frmEXIF
     ' *****************************************************************************
 
     Private Sub frmEXIF_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim mapdatum As String = ""
 
         cbLatRef.Items.Add("Nord")
         cbLatRef.Items.Add("Sud")
@@ -391,7 +390,6 @@ Public Class frmEXIF
     Public Sub ChangeFmtRw(ByVal fmt As String)
         Dim Gps_Alt As Double
         Dim gdth As String = ""
-        Dim crdNoRef As String = ""
         Dim crdTyp As String
         Dim Gps_Lat, Gps_Lon As Double
         Dim xdth As String = ""
@@ -500,12 +498,8 @@ Public Class frmEXIF
 
     Public Sub OpenIniDir()
         Dim cr As Boolean
-        Dim s As String = ""
         Dim path As String
         Dim path_init As String
-        Dim ip As Integer = -1
-        Dim detect As Boolean = False
-        Dim cp As Integer = 0
 
         ' Three parent levels above the startup folder plus "\Exemples\". Example:
         ' C:\Prog\src\bin\Release gives C:\Prog\Exemples\.
@@ -540,7 +534,6 @@ Public Class frmEXIF
 
     Public Sub OpenNewDir()
         Dim dlg As New FolderBrowserDialog()
-        Dim r As String = ""
 
         Try
             With dlg
@@ -608,7 +601,6 @@ Public Class frmEXIF
     Public Sub LoadCoord(ByVal PtCrt As Integer, ByVal PtSel As Integer, ByVal opt As String)
         Dim Gps_Alt As Double
         Dim gdth As String = ""
-        Dim crdNoRef As String = ""
         Dim f As String
         Dim Gps_Lat, Gps_Lon As Double
         Dim xdth As String = ""
@@ -687,7 +679,6 @@ Public Class frmEXIF
     ''' </summary>
     Private Function fmtNb(ByVal v As Double, ByVal n As Integer) As String
         'convertit v en n décimales
-        Dim s As String = ""
         Dim f As String = "0."
         Dim i As Integer
 
@@ -1067,7 +1058,6 @@ Public Class frmEXIF
     Public Function ChoixFichBatch() As String
         Dim FichBatch As String
         Dim op As New OpenFileDialog
-        Dim Batch As String
 
         FichBatch = GetSetting("RwGpsExif", "GpsParams", "BatchFile", _
             "C:\Program files\GpsExif\Exemples\ExListNmea.nmea")
@@ -1116,7 +1106,6 @@ Public Class frmEXIF
     Public Sub LoadPict(ByVal FilePath As String, ByVal Pict As PictureBox)
         Dim pg As Graphics = Nothing
         Dim aha As Single
-        Dim x As String = ""
         Dim ip As Image = Nothing
 
         Try
@@ -1361,9 +1350,6 @@ Public Class frmEXIF
 
     Private Sub BtBatchWrite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtBatchWrite.Click
         Dim fichBatch As String = ""
-        Dim s As System.IO.StreamReader = Nothing
-        Dim chaine As String = ""
-        Dim ptPhoto As Integer = 0
         Dim nbPhotos As Integer
         Dim r As Integer
 
@@ -1386,7 +1372,6 @@ Public Class frmEXIF
         If r = MsgBoxResult.Yes Then
             _Gx.BatchWrite(fichBatch, _dirPath, _fmtAffRw, True)
         End If
-        s = Nothing
 
     End Sub
 
