@@ -1297,21 +1297,21 @@ Suite:
     <System.Runtime.InteropServices.ComVisible(False)> _
     Private Function CreExifVersion(ByVal v As String) As Boolean
 
-        Dim bpi As PropertyItem() = _imgTmp.PropertyItems
+        Dim PIList As PropertyItem() = _imgTmp.PropertyItems
         Try
             '----gerer erreur si tentative d'écrire sans avoir lu----
-            Dim cpi As PropertyItem = bpi(0)
-            Dim TempsBinaire As Byte() = System.Text.Encoding.Default.GetBytes("0220")
-            cpi.Id = 36864   '  addr ExifVersion
-            cpi.Len = TempsBinaire.Length
-            cpi.Value = TempsBinaire
-            cpi.Type = ExifDataTypes.UnsignedByte
-            _imgTmp.SetPropertyItem(cpi)
+            Dim PI As PropertyItem = PIList(0)
+            Dim binT As Byte() = System.Text.Encoding.Default.GetBytes("0220")
+            PI.Id = 36864   '  addr ExifVersion
+            PI.Len = binT.Length
+            PI.Value = binT
+            PI.Type = ExifDataTypes.UnsignedByte
+            _imgTmp.SetPropertyItem(PI)
             CreExifVersion = True
         Catch
             CreExifVersion = False
         End Try
-        bpi = Nothing
+        PIList = Nothing
 
     End Function
 
@@ -2133,12 +2133,12 @@ Suite:
         Dim PAr As PropertyItem() = _imgTmp.PropertyItems
 
         Try
-            Dim binLWord As Boolean
-            Dim wngc As New Rat3Coord
+            Dim TagFound As Boolean
+            Dim RatCrd As New Rat3Coord
             Dim ReturnValue As New Sng1Coord
-            binLWord = False
+            TagFound = False
             lgn = ""
-            binLWord = False
+            TagFound = False
             ReturnValue.Ref = ""
 
             For Each lon In PAr
@@ -2146,56 +2146,56 @@ Suite:
                 If lon.Id = 3 Then
                     If lon.Type = ExifDataTypes.AsciiString And lon.Len = 2 Then
                         '   identifiant, type et longueur des données cohérents
-                        binLWord = True
+                        TagFound = True
                         Exit For
                     Else
                         '   données non cohérentes
                     End If
                 End If
             Next
-            If binLWord = True Then
+            If TagFound = True Then
                 ReturnValue.Ref = CStr(BitConverter.ToChar(lon.Value, 0))
             Else
                 ReturnValue.Ref = ""
             End If
 
-            binLWord = False
+            TagFound = False
             For Each lon In PAr
                 '   l'adresse correcte 4 (longitude) est recherchée dans les tags
                 If lon.Id = 4 Then
                     '   le codage des données est vérifié aussi
                     If lon.Type = ExifDataTypes.UnsignedRational And lon.Len = 24 Then
-                        binLWord = True
+                        TagFound = True
                         Exit For
                     Else
                     End If
                 End If
             Next
-            If binLWord = True Then
+            If TagFound = True Then
                 ReturnValue.Deg = 0
                 ReturnValue.Min = 0
                 ReturnValue.Sec = 0
 
-                wngc.Deg.Num = CInt(BitConverter.ToUInt32(lon.Value, 0))
+                RatCrd.Deg.Num = CInt(BitConverter.ToUInt32(lon.Value, 0))
                 Threading.Thread.Sleep(1)
-                wngc.Deg.Den = CInt(BitConverter.ToUInt32(lon.Value, 4))
+                RatCrd.Deg.Den = CInt(BitConverter.ToUInt32(lon.Value, 4))
                 Threading.Thread.Sleep(1)
-                wngc.Min.Num = CInt(BitConverter.ToUInt32(lon.Value, 8))
+                RatCrd.Min.Num = CInt(BitConverter.ToUInt32(lon.Value, 8))
                 Threading.Thread.Sleep(1)
-                wngc.Min.Den = CInt(BitConverter.ToUInt32(lon.Value, 12))
+                RatCrd.Min.Den = CInt(BitConverter.ToUInt32(lon.Value, 12))
                 Threading.Thread.Sleep(1)
-                wngc.Sec.Num = CInt(BitConverter.ToUInt32(lon.Value, 16))
+                RatCrd.Sec.Num = CInt(BitConverter.ToUInt32(lon.Value, 16))
                 Threading.Thread.Sleep(1)
-                wngc.Sec.Den = CInt(BitConverter.ToUInt32(lon.Value, 20))
+                RatCrd.Sec.Den = CInt(BitConverter.ToUInt32(lon.Value, 20))
                 Threading.Thread.Sleep(1)
 
                 lgn = Mf("GpsLongitude") & ReturnValue.Ref & " " & _
-                CStr(wngc.Deg.Num) & "/" & CStr(wngc.Deg.Den) & " - " & _
-                CStr(wngc.Min.Num) & "/" & CStr(wngc.Min.Den) & " - " & _
-                CStr(wngc.Sec.Num) & "/" & CStr(wngc.Sec.Den) & Chr(13) & Chr(10)
-                ReturnValue.Deg = CSng(wngc.Deg.Num) / CSng(wngc.Deg.Den)
-                ReturnValue.Min = CSng(wngc.Min.Num) / CSng(wngc.Min.Den)
-                ReturnValue.Sec = CSng(wngc.Sec.Num) / CSng(wngc.Sec.Den)
+                CStr(RatCrd.Deg.Num) & "/" & CStr(RatCrd.Deg.Den) & " - " & _
+                CStr(RatCrd.Min.Num) & "/" & CStr(RatCrd.Min.Den) & " - " & _
+                CStr(RatCrd.Sec.Num) & "/" & CStr(RatCrd.Sec.Den) & Chr(13) & Chr(10)
+                ReturnValue.Deg = CSng(RatCrd.Deg.Num) / CSng(RatCrd.Deg.Den)
+                ReturnValue.Min = CSng(RatCrd.Min.Num) / CSng(RatCrd.Min.Den)
+                ReturnValue.Sec = CSng(RatCrd.Sec.Num) / CSng(RatCrd.Sec.Den)
                 ReadLongitude = ReturnValue
                 Exit Try
             End If
@@ -2288,23 +2288,23 @@ Suite:
     Private Function ReadGpsVersion(Optional ByRef lgn As String = "") As String
         '   lecture du tag GpsVersionID
 
-        Dim bmp As Boolean
+        Dim TagFound As Boolean
         Dim binry As PropertyItem = Nothing
         Dim PAr As PropertyItem() = _imgTmp.PropertyItems
         Dim GpsVerId As String = ""
-        bmp = False
+        TagFound = False
 
         '   recherche du tag GpsVersionID (addr 0, type 1, longueur 4)
         For Each binry In PAr
             If binry.Id = 0 Then
                 If binry.Type = ExifDataTypes.UnsignedByte And binry.Len = 4 Then
-                    bmp = True
+                    TagFound = True
                     Exit For
                 End If
             End If
         Next
 
-        If bmp = True Then
+        If TagFound = True Then
             '   lecture de la version Gps
             GpsVerId = CStr(binry.Value(0)) & "." & CStr(binry.Value(1)) & "." & CStr(binry.Value(2)) & "." & CStr(binry.Value(3))
         Else
@@ -2402,77 +2402,77 @@ Suite:
         Dim PC As PropertyItem() = _imgTmp.PropertyItems
 
         Try
-            Dim binLWord As Boolean
-            Dim ExifTemp As New Rat3Coord
-            Dim ReturnValue_Signe_Rat3 As New Sng1Coord
-            binLWord = False
+            Dim TagFound As Boolean
+            Dim RatCrd As New Rat3Coord
+            Dim ReturnValue As New Sng1Coord
+            TagFound = False
             lgn = ""
-            binLWord = False
-            ReturnValue_Signe_Rat3.Ref = ""
+            TagFound = False
+            ReturnValue.Ref = ""
 
             For Each PA In PC
                 '   rechercher l'identifiant de la référence de latitude
                 If PA.Id = 1 Then
                     '   identifiant, type et longueur des données cohérents
                     If PA.Type = ExifDataTypes.AsciiString And PA.Len = 2 Then
-                        binLWord = True
+                        TagFound = True
                         Exit For
                     Else
                         '   données non cohérentes
                     End If
                 End If
             Next
-            If binLWord = True Then
+            If TagFound = True Then
                 ' BitConverter.ToChar reads two bytes as one UTF-16 char. The letter decodes
                 ' correctly only because the second byte is the NUL written after it.
-                ReturnValue_Signe_Rat3.Ref = CStr(BitConverter.ToChar(PA.Value, 0))
+                ReturnValue.Ref = CStr(BitConverter.ToChar(PA.Value, 0))
             Else
-                ReturnValue_Signe_Rat3.Ref = ""
+                ReturnValue.Ref = ""
             End If
 
-            binLWord = False
+            TagFound = False
             For Each PA In PC
                 '   l'adresse correcte 2 (latitude) est recherchée dans les tags
                 If PA.Id = 2 Then
                     '   le codage des données est vérifié aussi
                     If PA.Type = ExifDataTypes.UnsignedRational And PA.Len = 24 Then
-                        binLWord = True
+                        TagFound = True
                         Exit For
                     Else
                     End If
                 End If
             Next
 
-            If binLWord = True Then
-                ReturnValue_Signe_Rat3.Deg = 0
-                ReturnValue_Signe_Rat3.Min = 0
-                ReturnValue_Signe_Rat3.Sec = 0
+            If TagFound = True Then
+                ReturnValue.Deg = 0
+                ReturnValue.Min = 0
+                ReturnValue.Sec = 0
 
-                ExifTemp.Deg.Num = CInt(BitConverter.ToUInt32(PA.Value, 0))
+                RatCrd.Deg.Num = CInt(BitConverter.ToUInt32(PA.Value, 0))
                 Threading.Thread.Sleep(1)
-                ExifTemp.Deg.Den = CInt(BitConverter.ToUInt32(PA.Value, 4))
+                RatCrd.Deg.Den = CInt(BitConverter.ToUInt32(PA.Value, 4))
                 Threading.Thread.Sleep(1)
-                ExifTemp.Min.Num = CInt(BitConverter.ToUInt32(PA.Value, 8))
+                RatCrd.Min.Num = CInt(BitConverter.ToUInt32(PA.Value, 8))
                 Threading.Thread.Sleep(1)
-                ExifTemp.Min.Den = CInt(BitConverter.ToUInt32(PA.Value, 12))
+                RatCrd.Min.Den = CInt(BitConverter.ToUInt32(PA.Value, 12))
                 Threading.Thread.Sleep(1)
-                ExifTemp.Sec.Num = CInt(BitConverter.ToUInt32(PA.Value, 16))
+                RatCrd.Sec.Num = CInt(BitConverter.ToUInt32(PA.Value, 16))
                 Threading.Thread.Sleep(1)
-                ExifTemp.Sec.Den = CInt(BitConverter.ToUInt32(PA.Value, 20))
+                RatCrd.Sec.Den = CInt(BitConverter.ToUInt32(PA.Value, 20))
                 Threading.Thread.Sleep(1)
 
-                lgn = Mf("GpsLatitude") & ReturnValue_Signe_Rat3.Ref & " " & _
-                CStr(ExifTemp.Deg.Num) & " / " & CStr(ExifTemp.Deg.Den) & " - " & _
-                CStr(ExifTemp.Min.Num) & "/" & CStr(ExifTemp.Min.Den) & " - " & _
-                CStr(ExifTemp.Sec.Num) & "/" & CStr(ExifTemp.Sec.Den) & _
+                lgn = Mf("GpsLatitude") & ReturnValue.Ref & " " & _
+                CStr(RatCrd.Deg.Num) & " / " & CStr(RatCrd.Deg.Den) & " - " & _
+                CStr(RatCrd.Min.Num) & "/" & CStr(RatCrd.Min.Den) & " - " & _
+                CStr(RatCrd.Sec.Num) & "/" & CStr(RatCrd.Sec.Den) & _
                 Chr(13) & Chr(10)
                 ' A zero denominator gives infinity or NaN here, not an exception.
-                ReturnValue_Signe_Rat3.Deg = CSng(ExifTemp.Deg.Num) / CSng(ExifTemp.Deg.Den)
-                ReturnValue_Signe_Rat3.Min = CSng(ExifTemp.Min.Num) / CSng(ExifTemp.Min.Den)
-                ReturnValue_Signe_Rat3.Sec = CSng(ExifTemp.Sec.Num) / CSng(ExifTemp.Sec.Den)
+                ReturnValue.Deg = CSng(RatCrd.Deg.Num) / CSng(RatCrd.Deg.Den)
+                ReturnValue.Min = CSng(RatCrd.Min.Num) / CSng(RatCrd.Min.Den)
+                ReturnValue.Sec = CSng(RatCrd.Sec.Num) / CSng(RatCrd.Sec.Den)
             End If
-            ReadLatitudeAndFmt = ReturnValue_Signe_Rat3
-            fmtLu = GetFmtCoord(ExifTemp)
+            ReadLatitudeAndFmt = ReturnValue
+            fmtLu = GetFmtCoord(RatCrd)
 
         Catch
             ReadLatitudeAndFmt = Nothing
@@ -2591,24 +2591,23 @@ Suite:
         Dim PropAref As PropertyItem() = _imgTmp.PropertyItems
 
         Try
-            Dim bedt As Boolean
-            Dim WGsng1crd As New Rat3Coord
+            Dim TagFound As Boolean
+            Dim RatCrd As New Rat3Coord
             Dim ReturnValue As New Sng1Coord
-            bedt = False
+            TagFound = False
             lgn = ""
             ReturnValue.Ref = ""
-            Dim Compres As UInt32
 
             '   référence d'altitude : tag 5, type 1, longueur 1
             For Each alt In PropAref
                 If alt.Id = 5 Then
                     If alt.Type = ExifDataTypes.UnsignedByte And alt.Len = 1 Then
-                        bedt = True
+                        TagFound = True
                         Exit For
                     End If
                 End If
             Next
-            If bedt = True Then
+            If TagFound = True Then
                 ReturnValue.Ref = CStr(alt.Value(0))
                 If ReturnValue.Ref = "0" Then SgnAlt = "P" Else SgnAlt = "M"
             Else
@@ -2617,28 +2616,27 @@ Suite:
             End If
 
 
-            bedt = False
+            TagFound = False
             For Each alt In PropAref
                 '   altitude : tag 6, type 5, longueur 8
                 If alt.Id = 6 Then
                     If alt.Type = ExifDataTypes.UnsignedRational And alt.Len = 8 Then
-                        bedt = True
+                        TagFound = True
                         Exit For
                     End If
                 End If
             Next
-            If bedt = True Then
+            If TagFound = True Then
                 ReturnValue.Deg = 0
                 ReturnValue.Min = 0
                 ReturnValue.Sec = 0
-                Compres = BitConverter.ToUInt32(alt.Value, 0)
-                WGsng1crd.Deg.Num = CInt(Compres)
-                WGsng1crd.Deg.Den = CInt(BitConverter.ToUInt32(alt.Value, 4))
+                RatCrd.Deg.Num = CInt(BitConverter.ToUInt32(alt.Value, 0))
+                RatCrd.Deg.Den = CInt(BitConverter.ToUInt32(alt.Value, 4))
                 Threading.Thread.Sleep(1)
                 lgn = Mf("GpsAltitude") & SgnAlt & " " & _
-                CStr(WGsng1crd.Deg.Num) & "/" & CStr(WGsng1crd.Deg.Den) & Chr(13) & Chr(10)
+                CStr(RatCrd.Deg.Num) & "/" & CStr(RatCrd.Deg.Den) & Chr(13) & Chr(10)
                 Threading.Thread.Sleep(1)
-                ReturnValue.Deg = CSng(WGsng1crd.Deg.Num) / CSng(WGsng1crd.Deg.Den)
+                ReturnValue.Deg = CSng(RatCrd.Deg.Num) / CSng(RatCrd.Deg.Den)
                 ReadAltitude = ReturnValue
                 Exit Try
             End If
@@ -2729,46 +2727,44 @@ Suite:
     <System.Runtime.InteropServices.ComVisible(False)> _
     Private Function WriteGpsDateAndTimeStamp(ByVal SValue As String) As Boolean
         'écriture de l'heure au format gps (tag 7)
-        Dim TempsBinaire() As Byte
+        Dim binT() As Byte
         Dim Heures As UInt32
-        Dim mimimuN As UInt32 '   minutes 
-        Dim ColorStpOk As Boolean = False
-        Dim BmeStp As PropertyItem
-        Dim PropItems As PropertyItem() = _imgTmp.PropertyItems
+        Dim Minutes As UInt32
+        Dim OkW As Boolean = False
+        Dim PI As PropertyItem
+        Dim PIList As PropertyItem() = _imgTmp.PropertyItems
 
-        BmeStp = PropItems(0)
-        '   10 chars "2009:06:04"
+        PI = PIList(0)
         Dim Secondes As UInt32
-        Dim SecMetR As UInt32
-
+        Dim Denominateur As UInt32
 
         Heures = CUInt(Mid(SValue, 12, 2))
-        mimimuN = CUInt(Mid(SValue, 15, 2))
+        Minutes = CUInt(Mid(SValue, 15, 2))
         Secondes = CUInt(Mid(SValue, 18, 2))
-        SecMetR = 1
+        Denominateur = 1
 
-        TempsBinaire = New Byte(0) {}
+        binT = New Byte(0) {}
         Try
-            BmeStp.Type = ExifDataTypes.UnsignedRational
-            BmeStp.Id = 7  '   addr
-            BmeStp.Len = 24
-            TempsBinaire = TransfByte(TempsBinaire, Heures)
-            TempsBinaire = TransfByte(TempsBinaire, SecMetR)
-            TempsBinaire = TransfByte(TempsBinaire, mimimuN)
-            TempsBinaire = TransfByte(TempsBinaire, SecMetR)
-            TempsBinaire = TransfByte(TempsBinaire, Secondes)
-            TempsBinaire = TransfByte(TempsBinaire, SecMetR)
-            BmeStp.Value = TempsBinaire
-            _imgTmp.SetPropertyItem(BmeStp)
-            ColorStpOk = True
+            PI.Type = ExifDataTypes.UnsignedRational
+            PI.Id = 7  '   addr
+            PI.Len = 24
+            binT = TransfByte(binT, Heures)
+            binT = TransfByte(binT, Denominateur)
+            binT = TransfByte(binT, Minutes)
+            binT = TransfByte(binT, Denominateur)
+            binT = TransfByte(binT, Secondes)
+            binT = TransfByte(binT, Denominateur)
+            PI.Value = binT
+            _imgTmp.SetPropertyItem(PI)
+            OkW = True
 
         Catch
-            ColorStpOk = False
+            OkW = False
         End Try
 
-        PropItems = Nothing '   libérer l'adresse
-        BmeStp = Nothing '   libérer l'adresse
-        WriteGpsDateAndTimeStamp = ColorStpOk
+        PIList = Nothing '   libérer l'adresse
+        PI = Nothing '   libérer l'adresse
+        WriteGpsDateAndTimeStamp = OkW
 
     End Function
 
@@ -2779,25 +2775,25 @@ Suite:
         Dim j As Integer
         Dim I As Integer
         Dim InitLen As Integer
-        Dim bmePI As PropertyItem
+        Dim PI As PropertyItem
         Dim InitType As Short = -1
         InitLen = -1
 
-        bmePI = img.GetPropertyItem(36864)
+        PI = img.GetPropertyItem(36864)
         Try
             '   écriture de la référence
-            bmePI.Type = ExifDataTypes.UnsignedByte
-            bmePI.Len = 2
-            bmePI.Value(0) = Asc(ref)
-            bmePI.Value(1) = 0
-            img.SetPropertyItem(bmePI)
+            PI.Type = ExifDataTypes.UnsignedByte
+            PI.Len = 2
+            PI.Value(0) = Asc(ref)
+            PI.Value(1) = 0
+            img.SetPropertyItem(PI)
         Catch
         End Try
 
-        For Each bmePI In img.PropertyItems
-            If bmePI.Id = 0 Then
-                InitType = bmePI.Type
-                InitLen = bmePI.Len
+        For Each PI In img.PropertyItems
+            If PI.Id = 0 Then
+                InitType = PI.Type
+                InitLen = PI.Len
                 If InitType = ExifDataTypes.UnsignedByte And InitLen = 4 Then
                     Exit For
                 Else
@@ -2806,19 +2802,19 @@ Suite:
             End If
         Next
 
-        bmePI.Id = 2
-        bmePI.Len = 24
-        bmePI.Type = ExifDataTypes.UnsignedRational
+        PI.Id = 2
+        PI.Len = 24
+        PI.Type = ExifDataTypes.UnsignedRational
 
         For j = 0 To 3
             For I = 0 To 3
-                bmePI.Value(j) = 1
+                PI.Value(j) = 1
             Next
             For I = 4 To 6
-                bmePI.Value(j * 8 + I) = 0
+                PI.Value(j * 8 + I) = 0
             Next
-            bmePI.Value(j * 8 + 7) = 1
-            img.SetPropertyItem(bmePI)
+            PI.Value(j * 8 + 7) = 1
+            img.SetPropertyItem(PI)
         Next
 
     End Sub
@@ -2830,8 +2826,8 @@ Suite:
         Dim MSGxAuteu As String
         Dim MSGxPcmts As String
         Dim MSGxmotcl As String
-        Dim BmePrtf As PropertyItem
-        Dim BmepTa As PropertyItem()
+        Dim PI As PropertyItem
+        Dim PIList As PropertyItem()
         Dim MSGxPsuje As String
         Dim MSGxptitle As String = "XPTitre"
         MSGxPcmts = "XPComments"
@@ -2839,48 +2835,48 @@ Suite:
         MSGxmotcl = "XPKeyWords"
         MSGxPsuje = "XPSujet"
 
-        BmepTa = _imgTmp.PropertyItems
-        BmePrtf = BmepTa(0)
+        PIList = _imgTmp.PropertyItems
+        PI = PIList(0)
 
         '   titre
-        Dim TempsBinaire As Byte() = System.Text.Encoding.Default.GetBytes(MSGxptitle)
-        BmePrtf.Id = 40091
-        BmePrtf.Len = TempsBinaire.Length
-        BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = ExifDataTypes.UnsignedByte
-        _imgTmp.SetPropertyItem(BmePrtf)
+        Dim binT As Byte() = System.Text.Encoding.Default.GetBytes(MSGxptitle)
+        PI.Id = 40091
+        PI.Len = binT.Length
+        PI.Value = binT
+        PI.Type = ExifDataTypes.UnsignedByte
+        _imgTmp.SetPropertyItem(PI)
 
         '   commentaires
-        TempsBinaire = System.Text.Encoding.Default.GetBytes(MSGxPcmts)
-        BmePrtf.Id = 40092
-        BmePrtf.Len = TempsBinaire.Length
-        BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = ExifDataTypes.UnsignedByte
-        _imgTmp.SetPropertyItem(BmePrtf)
+        binT = System.Text.Encoding.Default.GetBytes(MSGxPcmts)
+        PI.Id = 40092
+        PI.Len = binT.Length
+        PI.Value = binT
+        PI.Type = ExifDataTypes.UnsignedByte
+        _imgTmp.SetPropertyItem(PI)
 
         '   auteur
-        TempsBinaire = System.Text.Encoding.Default.GetBytes(MSGxAuteu)
-        BmePrtf.Id = 40093
-        BmePrtf.Len = TempsBinaire.Length
-        BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = ExifDataTypes.UnsignedByte
-        _imgTmp.SetPropertyItem(BmePrtf)
+        binT = System.Text.Encoding.Default.GetBytes(MSGxAuteu)
+        PI.Id = 40093
+        PI.Len = binT.Length
+        PI.Value = binT
+        PI.Type = ExifDataTypes.UnsignedByte
+        _imgTmp.SetPropertyItem(PI)
 
         '   mots clés
-        TempsBinaire = System.Text.Encoding.Default.GetBytes(MSGxmotcl)
-        BmePrtf.Id = 40094
-        BmePrtf.Len = TempsBinaire.Length
-        BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = ExifDataTypes.UnsignedByte
-        _imgTmp.SetPropertyItem(BmePrtf)
+        binT = System.Text.Encoding.Default.GetBytes(MSGxmotcl)
+        PI.Id = 40094
+        PI.Len = binT.Length
+        PI.Value = binT
+        PI.Type = ExifDataTypes.UnsignedByte
+        _imgTmp.SetPropertyItem(PI)
 
         '   sujet
-        TempsBinaire = System.Text.Encoding.Default.GetBytes(MSGxPsuje)
-        BmePrtf.Id = 40095
-        BmePrtf.Len = TempsBinaire.Length
-        BmePrtf.Value = TempsBinaire
-        BmePrtf.Type = ExifDataTypes.UnsignedByte
-        _imgTmp.SetPropertyItem(BmePrtf)
+        binT = System.Text.Encoding.Default.GetBytes(MSGxPsuje)
+        PI.Id = 40095
+        PI.Len = binT.Length
+        PI.Value = binT
+        PI.Type = ExifDataTypes.UnsignedByte
+        _imgTmp.SetPropertyItem(PI)
 
     End Sub
 
@@ -3017,14 +3013,14 @@ Suite:
     ByVal typCrd As String, ByVal ref As String, ByVal valIn As Double, _
     ByVal fmtCoord As String) As Rat3Coord
         '----création des coordonnées rationnelles selon le format
-        Dim Sgizle As Single
-        Dim smthrg As Double
-        Dim msYnger As Rat3Coord = IniRatCoord()
+        Dim NbDec As Single
+        Dim ValDen As Double
+        Dim ReturnValue As Rat3Coord = IniRatCoord()
 
-        Dim xd As Double
-        Dim hgy As Double
+        Dim Reste As Double
+        Dim Secondes As Double
         ' stocker le ref
-        msYnger.Ref = ref
+        ReturnValue.Ref = ref
 
         ' Altitude always uses "D2M0S0", and WriteRatCoord writes only its degree part: 120.5
         ' m becomes 12050/100.
@@ -3033,27 +3029,27 @@ Suite:
         End If
 
         '   valeur en secondes de degré
-        hgy = valIn * 3600
-        Sgizle = CSng(Mid(fmtCoord, 2, 1))
-        msYnger.Deg.Den = CInt(System.Math.Pow(10, Sgizle))
-        smthrg = (hgy / 3600) * msYnger.Deg.Den
-        msYnger.Deg.Num = CInt(Int(smthrg))
-        xd = (smthrg - msYnger.Deg.Num) / msYnger.Deg.Den * 3600
-        hgy = xd
+        Secondes = valIn * 3600
+        NbDec = CSng(Mid(fmtCoord, 2, 1))
+        ReturnValue.Deg.Den = CInt(System.Math.Pow(10, NbDec))
+        ValDen = (Secondes / 3600) * ReturnValue.Deg.Den
+        ReturnValue.Deg.Num = CInt(Int(ValDen))
+        Reste = (ValDen - ReturnValue.Deg.Num) / ReturnValue.Deg.Den * 3600
+        Secondes = Reste
 
-        Sgizle = CSng(Mid(fmtCoord, 4, 1)) '   nombre de décimales selon choix utilisateur
-        msYnger.Min.Den = CInt(System.Math.Pow(10, Sgizle))
-        smthrg = (hgy / 60) * msYnger.Min.Den
-        msYnger.Min.Num = CInt(Int(smthrg))
-        xd = (smthrg - msYnger.Min.Num) / msYnger.Min.Den * 60
-        hgy = xd
+        NbDec = CSng(Mid(fmtCoord, 4, 1)) '   nombre de décimales selon choix utilisateur
+        ReturnValue.Min.Den = CInt(System.Math.Pow(10, NbDec))
+        ValDen = (Secondes / 60) * ReturnValue.Min.Den
+        ReturnValue.Min.Num = CInt(Int(ValDen))
+        Reste = (ValDen - ReturnValue.Min.Num) / ReturnValue.Min.Den * 60
+        Secondes = Reste
 
-        Sgizle = CSng(Mid(fmtCoord, 6, 1)) '   nombre de décimales selon choix utilisateur
-        msYnger.Sec.Den = CInt(System.Math.Pow(10, Sgizle))
-        smthrg = (hgy) * msYnger.Sec.Den
+        NbDec = CSng(Mid(fmtCoord, 6, 1)) '   nombre de décimales selon choix utilisateur
+        ReturnValue.Sec.Den = CInt(System.Math.Pow(10, NbDec))
+        ValDen = (Secondes) * ReturnValue.Sec.Den
 
-        msYnger.Sec.Num = CInt(smthrg)
-        ConvertSngToRat = msYnger
+        ReturnValue.Sec.Num = CInt(ValDen)
+        ConvertSngToRat = ReturnValue
 
     End Function
 
@@ -3223,30 +3219,30 @@ Suite:
     ''' </summary>
     Private Function WriteTagStringAzt(ByRef tID As UInt16, ByVal SValue As String) As Boolean
         '   écriture d'un tag chaîne ascii
-        Dim BmeStp As PropertyItem
+        Dim PI As PropertyItem
         Dim OkW As Boolean = False
-        Dim PropItems As PropertyItem()
+        Dim PIList As PropertyItem()
 
-        PropItems = _imgTmp.PropertyItems
-        BmeStp = PropItems(0)
+        PIList = _imgTmp.PropertyItems
+        PI = PIList(0)
 
-        Dim TempsBinaire As Byte() = System.Text.Encoding.ASCII.GetBytes(SValue & Chr(0))
+        Dim binT As Byte() = System.Text.Encoding.ASCII.GetBytes(SValue & Chr(0))
 
         Try
             '   écrire valeur
-            BmeStp.Id = tID  '   addr
-            BmeStp.Len = TempsBinaire.Length
-            BmeStp.Value = TempsBinaire
-            BmeStp.Type = ExifDataTypes.AsciiString
-            _imgTmp.SetPropertyItem(BmeStp)
+            PI.Id = tID  '   addr
+            PI.Len = binT.Length
+            PI.Value = binT
+            PI.Type = ExifDataTypes.AsciiString
+            _imgTmp.SetPropertyItem(PI)
             OkW = True
 
         Catch
             OkW = False
         End Try
-        PropItems = Nothing
-        BmeStp = Nothing
-        TempsBinaire = Nothing
+        PIList = Nothing
+        PI = Nothing
+        binT = Nothing
     End Function
 
     Private Function fFileSave() As String

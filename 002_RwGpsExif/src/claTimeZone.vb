@@ -142,7 +142,7 @@ Public Class claTimeZone
         Dim lOffset As Long
         Dim dResult As Date
         Dim sTimeZone As String
-        Dim isEastOfEurope As Boolean
+        Dim isAheadOfUtc As Boolean
 
         sYear = Left$(sIso8601, 4)
         sMonth = Mid$(sIso8601, 6, 2)
@@ -159,12 +159,12 @@ Public Class claTimeZone
         ' "Z" becomes "+00:00" so the sign and digit positions below always exist.
         sTimeZone = Replace(sTimeZone, "Z", "+00:00") 'if zulu (ie GMT0)
 
-        isEastOfEurope = CBool(IIf(Left$(sTimeZone, 1) = "+", True, False))
+        isAheadOfUtc = CBool(IIf(Left$(sTimeZone, 1) = "+", True, False))
         lOffset = CLng(Mid$(sTimeZone, (Len(sTimeZone) - 4), 2)) * 60 + CLng(Right$(sTimeZone, 2))
 
         ' A zone ahead of UTC is subtracted to reach UTC, and one behind is added. GetTimeHere
         ' then applies this machine's offset.
-        If isEastOfEurope Then
+        If isAheadOfUtc Then
             dResult = DateAdd("n", -lOffset, dResult)
         Else
             dResult = DateAdd("n", lOffset, dResult)
@@ -180,7 +180,7 @@ Public Class claTimeZone
         Dim lPos As Integer
         Dim lOffset As Long
         Dim dResult As Date
-        Dim isEastOfEurope As Boolean
+        Dim isAheadOfUtc As Boolean
 
         sTimeZone = sRfc822
 
@@ -219,7 +219,7 @@ Public Class claTimeZone
         ' Once colons are gone, the fifth character from the end is the sign, e.g. "+0530" gives
         ' "+". Anything other than "-" counts as ahead of UTC.
         sPlusMinus = Mid$(sCompressed, Len(sCompressed) - 4, 1)
-        isEastOfEurope = CBool(IIf(sPlusMinus = "-", False, True))
+        isAheadOfUtc = CBool(IIf(sPlusMinus = "-", False, True))
 
         ' The zone is taken after the last space. lPos + 2 skips both the space and the sign.
         lPos = InStrRev(sTimeZone, " ")
@@ -232,7 +232,7 @@ Public Class claTimeZone
             lOffset = 0 'Thu, 2 Mar 2006 21:06:28 +0000
         End If
 
-        If isEastOfEurope Then
+        If isAheadOfUtc Then
             dResult = DateAdd("n", -lOffset, dResult)
         Else
             dResult = DateAdd("n", lOffset, dResult)

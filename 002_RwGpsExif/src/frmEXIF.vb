@@ -1105,7 +1105,7 @@ Public Class frmEXIF
 
     Public Sub LoadPict(ByVal FilePath As String, ByVal Pict As PictureBox)
         Dim pg As Graphics = Nothing
-        Dim aha As Single
+        Dim Ytemp As Single
         Dim ip As Image = Nothing
 
         Try
@@ -1129,16 +1129,16 @@ Public Class frmEXIF
             pg = Graphics.FromImage(imgScaled)
             ' ce test est pour le cas ou on met juste un overview de la
             ' fenètre autorisée
-            Dim nlw As Single = CSng((Pict.Height / ImgOne.Height) * ImgOne.Width)
-            If nlw > Pict.Width Then
-                nlw = Pict.Width
-                aha = (Pict.Width / ImgOne.Width) * ImgOne.Height
+            Dim Xtemp As Single = CSng((Pict.Height / ImgOne.Height) * ImgOne.Width)
+            If Xtemp > Pict.Width Then
+                Xtemp = Pict.Width
+                Ytemp = (Pict.Width / ImgOne.Width) * ImgOne.Height
             Else
-                aha = Pict.Height
+                Ytemp = Pict.Height
             End If
 
-            Dim x1 As Single = CSng(Pict.Width / 2 - nlw / 2 - 1)
-            Dim y1 As Single = CSng(Pict.Height / 2 - aha / 2)
+            Dim x1 As Single = CSng(Pict.Width / 2 - Xtemp / 2 - 1)
+            Dim y1 As Single = CSng(Pict.Height / 2 - Ytemp / 2)
             Dim a1, a2 As Single
 
             a1 = CSng(ImgOne.Height / ImgOne.Width)
@@ -1147,13 +1147,13 @@ Public Class frmEXIF
             ' When the two height/width ratios are within 10%, the image is stretched to fill the
             ' whole box. Example: 4000×3000 in 284×213 gives 0.75 against 0.75.
             If Abs(1 - a1 / a2) < 0.1 Then
-                nlw = Pict.Width
-                aha = Pict.Height
+                Xtemp = Pict.Width
+                Ytemp = Pict.Height
                 x1 = 0
                 y1 = 0
             End If
 
-            pg.DrawImage(ImgOne, x1, y1, nlw, aha)
+            pg.DrawImage(ImgOne, x1, y1, Xtemp, Ytemp)
             Pict.Image = imgScaled
 
             pg.Dispose()
