@@ -717,7 +717,6 @@ Suite:
             Right("00" & Hre, 2) & ":" & _
             Right("00" & Min, 2) & ":" & _
             Right("00" & Sec, 2)
-            J = CInt(J)
         End If
 
     End Function
