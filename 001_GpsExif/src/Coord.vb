@@ -703,6 +703,10 @@ Suite:
         If QdHr = "" Then
             fDtHrLoc = ""
         Else
+            ' A valid date-time is shifted as a whole, so past midnight the date moves too.
+            If Util.VerfStrDateTime(Replace(DthrUtc, ";", " "), False) Then
+                Return Replace(Util.AddDateStr(Replace(DthrUtc, ";", " "), Deca), " ", ";")
+            End If
             J = CInt(Mid(DthrUtc, 9, 2))
             H = (CDbl(Mid(DthrUtc, 12, 2)) * 3600) + (CDbl(Mid(DthrUtc, 15, 2)) * 60) + CDbl(Mid(DthrUtc, 18, 2))
             S = H + (Deca * 3600)
@@ -710,9 +714,6 @@ Suite:
             M = S - Hre * 3600
             Min = Int(M / 60)
             Sec = Int(M - Min * 60)
-            If (Hre >= 24 Or Hre < 0) AndAlso Util.VerfStrDateTime(Replace(DthrUtc, ";", " "), False) Then
-                Return Replace(Util.AddDateStr(Replace(DthrUtc, ";", " "), Deca), " ", ";")
-            End If
             fDtHrLoc = QdHr & Right("00" & J, 2) & ";" & _
             Right("00" & Hre, 2) & ":" & _
             Right("00" & Min, 2) & ":" & _
